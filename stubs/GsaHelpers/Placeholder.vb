@@ -1,0 +1,2 @@
+Namespace PlaceholderGsaHelpers
+End Namespace

@@ -1,0 +1,2 @@
+Namespace PlaceholderRevitAPI
+End Namespace

@@ -1,0 +1,2 @@
+Namespace PlaceholderWizardBase
+End Namespace
