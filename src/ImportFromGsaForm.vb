@@ -816,7 +816,7 @@ Public Class ImportFromGsaForm
         End If
     End Sub
 
-    Private Sub grdColumn_DataError(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs)
+    Private Sub grdColumn_DataError(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles grdColumn.DataError
         Debug.Print(e.Exception.Message)
         Dim row As Integer = e.RowIndex
 
@@ -870,7 +870,7 @@ Public Class ImportFromGsaForm
     End Function
 
     ' This will Show warning about empty column as soon as user leave the row
-    Private Sub grdColumn_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub grdColumn_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdColumn.RowLeave
         grdColumn.EndEdit()
         lblrowwarnings.Visible = False
         If CheckEMptyColumn(e.RowIndex, True).Equals(True) Then
@@ -1112,7 +1112,7 @@ Public Class ImportFromGsaForm
         UpdateMappingDB()
     End Sub
 
-    Private Sub chkOffset_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkOffset_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkOffset.CheckedChanged
         If Not m_ImportFromGsa Is Nothing Then
             If (Me.chkOffset.Checked) Then
                 'Import member/element offsets to Revit analytical offsets
@@ -1124,7 +1124,7 @@ Public Class ImportFromGsaForm
         End If
     End Sub
 
-    Private Sub chkAlign_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkAlign_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAlign.CheckedChanged
         If Not m_ImportFromGsa Is Nothing Then
             If (Me.chkAlign.Checked) Then
                 ' Yes we need to align the GSA model

@@ -157,7 +157,7 @@ Public Class UpdateFromGsaForm
     End If
   End Sub
 
-  Private Sub chkOffset_CheckedChanged(sender As Object, e As EventArgs)
+  Private Sub chkOffset_CheckedChanged(sender As Object, e As EventArgs) Handles chkOffset.CheckedChanged
     If m_dataBuffer IsNot Nothing Then
       If chkOffset.Checked Then
         m_dataBuffer.m_bNoOffset = False
@@ -167,7 +167,7 @@ Public Class UpdateFromGsaForm
     End If
   End Sub
 
-  Private Sub chkAlign_CheckedChanged(sender As Object, e As EventArgs)
+  Private Sub chkAlign_CheckedChanged(sender As Object, e As EventArgs) Handles chkAlign.CheckedChanged
     If m_dataBuffer IsNot Nothing Then
       If chkAlign.Checked Then
         m_dataBuffer.m_bAlign = True
