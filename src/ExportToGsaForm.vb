@@ -266,6 +266,11 @@ NorVarible:       i = i + 1
 
     End Sub
 
+    Private Sub ExportToGsaForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Edits of the mapping grids, such as rows deleted from the column grid, are saved.
+        UpdateMappingDB()
+    End Sub
+
     Private Sub Button_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Help.Click
         ' The help file is looked for next to the add-in assembly. For example, a location of
         ' "D:\Addin\GsRevit.dll" gives "D:\Addin\gsa.chm".

@@ -298,6 +298,12 @@ Partial Public Class ExportToGsaLogForm
 		SetSelection()
 		MapElements()
 		MapProperties()
+		' Sections mapped by the description shared parameter are shown for review; OK writes the
+		' edited numbers, names and descriptions into m_SectionMap.
+		If m_bDescMap Then
+			Dim mapForm As New ExportMappingForm(m_SectionMap, m_allElements, m_bDescMap)
+			mapForm.ShowDialog()
+		End If
 
 		Me.AppendRtf(("\par"))
 		Me.AppendRtf(("\b Grid Planes\b0 \par"))
@@ -1794,7 +1800,7 @@ Partial Public Class ExportToGsaLogForm
 	''' <param name="e">Element representing the Load in Revit</param>
 	Private Sub Export_Load(ByRef e As Element)
 
-		If TypeOf e Is AreaLoad Then
+		If TypeOf e Is AreaLoad AndAlso m_dataBuffer.m_bRevitArea Then
 			Dim ele As AreaLoad = DirectCast(e, AreaLoad)
 			' Only the boundary geometry is written. Each Line or Arc of each loop becomes a
 			' GSA line whose nodes are set as grid nodes of grid 0. Other curve kinds are
@@ -1822,7 +1828,7 @@ Partial Public Class ExportToGsaLogForm
 		End If
 
 		'LoadLine
-		If TypeOf e Is LineLoad Then
+		If TypeOf e Is LineLoad AndAlso m_dataBuffer.m_bRevitLine Then
 			Dim ele As LineLoad = DirectCast(e, LineLoad)
 
 			Dim dStartPt As XYZ = New XYZ(ele.StartPoint.X, ele.StartPoint.Y, ele.StartPoint.Z)

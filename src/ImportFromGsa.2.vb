@@ -125,13 +125,18 @@ Public Class UpdateFromGsa
       log.Text = "Update from Pellenex GSA - Log: " & m_sLogFileName
       ' The coordinate tolerance and its units must be passed before the log dialog opens.
       log.SetComparisonTolParams(ufg.m_TolCoorComparison, ufg.m_sTolUnits)
+      ' The command is in manual transaction mode, so the update's model changes need their own.
+      Dim trans As New Transaction(m_revitObj.ActiveUIDocument.Document, CommandName)
+      trans.Start()
       Try
         log.ShowDialog()
       Catch ex As Exception
+        trans.RollBack()
         MessageBox.Show("Update failed")
         message = ex.Message & ". " & log.Text & " - failed."
         Return Result.Failed
       End Try
+      trans.Commit()
     End If
     Return Result.Succeeded
 

@@ -545,6 +545,8 @@ Public Class ImportFromGsaForm
     End Sub
 
     Private Sub quitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WizardControl1.CancelButtonClick
+        ' Mapping edits not yet saved are offered for saving before the wizard closes.
+        If CorrectUpdateMappingDBWarnings() Then UpdateMappingDB()
         ' The GSA file is closed only on cancel.
         m_gsaObj.GsaCloseFile()
         Me.Close()
@@ -730,6 +732,7 @@ Public Class ImportFromGsaForm
             symbSection.SymbolName = Me.sectionGrid(3, row).Value
             If String.Equals(symbSection.SymbolName, "<Unmapped>") Then
                 unmappedSections = True
+                symbSection.uid = ""
             End If
             ' Check to see if the new symbol is pre-loaded, if so set uid
             ' First find the list to look in
@@ -742,7 +745,7 @@ Public Class ImportFromGsaForm
 
             ' Only the first key that carries this display name is used. Two loaded types with the
             ' same "Family>Type" text therefore resolve to the same uid. Names not found in the
-            ' list, such as "<Unmapped>", keep their earlier uid.
+            ' list keep their earlier uid; "<Unmapped>" has none.
             If listOfLoaded.ContainsValue(symbSection.SymbolName) Then
                 symbSection.uid = RevitUtil.FormatMapKey(listOfLoaded.Keys(listOfLoaded.IndexOfValue(symbSection.SymbolName)))
                 symbSection.newlyImported = True

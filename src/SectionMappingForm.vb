@@ -89,7 +89,7 @@ Public Class SectionMappingForm
          Dim sTag As String() = kv.Value.Split("@"c)
          grdMissing.Rows.Add()
          grdMissing.Rows(i).Cells(colGSASecDesc.Name).Value = sTag(0)
-         grdMissing.Rows(i).Cells(colFamilyType.Name).Value = sTag(2) & " - " & sTag(3)
+         grdMissing.Rows(i).Cells(colFamilyType.Name).Value = sTag(2) & ":" & sTag(3)
          grdMissing.Rows(i).Cells(colUsage.Name).Value = sTag(1)
          i = i + 1
       Next kv

@@ -427,6 +427,7 @@ Public Class UpdateFromGsaLogForm
 
         ' Conversion factors such as m_cfLength are assigned whatever the units entry says,
         ' before any coordinate is read.
+        m_gsaObj.RevitUnits = m_units
         m_gsaObj.AssignUnitsCF()
 
     End Sub
