@@ -2588,11 +2588,11 @@ Partial Public Class ExportToGsaLogForm
 					m_gsaObj.Member(iElem, sName, iGsaProp, sGsaSid, iGsaTopo, dGsaRadius, iGsaOrNode, dGsaBeta, sGsaRelease0, sGsaRelease1, dGsaOffset0, dGsaOffset1, gsaType, gsaMat)
 				End If
 
-				' A true CompareList result, or any difference in property, radius,
+				' A different topology, or any difference in property, radius,
 				' orientation node, beta (to 0.0001), releases or offsets, rewrites the entity
 				' under its existing number. The file's releases are upper-cased, so "fff"
 				' matches "FFF".
-				If RevitUtil.CompareList(iTopoList, iGsaTopo) _
+				If Not RevitUtil.CompareList(iTopoList, iGsaTopo) _
 					Or iProp <> iGsaProp _
 					Or dRadius <> dGsaRadius _
 					Or iOrNode <> iGsaOrNode _
@@ -2659,11 +2659,10 @@ Partial Public Class ExportToGsaLogForm
 		' Assume that the member or element do export is straight
 		dRadius = 0.0
 
-		Dim iTopoList As New List(Of Integer)
-
 		Dim strMemDescription As [String] = ""
 		'Export all the points of listOfPoints excepted the last one.
 		For ct As Integer = 0 To arrayPoints.Count - 2
+		Dim iTopoList As New List(Of Integer)
 			' Obtained the point of the beam
 			Dim points As XYZ = arrayPoints(ct)
 			' GsaNodeAt is called without the grid flag, so these nodes are not grid nodes.

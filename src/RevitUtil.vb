@@ -646,10 +646,9 @@ Public Class RevitUtil
       iMiddle = CInt((minNumPoint - 1) / 2) + 1
     End If
     ' With 5 tessellation points plus the centre (Count 6), minNumPoint is 5 and iMiddle is 3,
-    ' so indexes 0, 2 and 3 are returned. With 6 points plus the centre, indexes 0, 2 and 4 are
-    ' returned.
+    ' so indexes 0, 2 and 4 are returned: the start, a middle point and the end.
     minListPoint.Add(arcList(iMiddle - 1))
-    minListPoint.Add(arcList(minNumPoint - 1 - 1))
+    minListPoint.Add(arcList(minNumPoint - 1))
     Return minListPoint
   End Function
 
@@ -1022,7 +1021,7 @@ Public Class RevitUtil
 
     If map.Keys.Item(Number - 1) < elevation Then
       Dim IdString As String
-      IdString = map.Values.Item(0)
+      IdString = map.Values.Item(Number - 1)
       Return CType(revitObj.GetElement(IdString), Level)
     End If
 
@@ -1076,6 +1075,7 @@ Public Class RevitUtil
               If ElementId.InvalidElementId = paramMaterial.AsElementId Then
                 If Not (familyComponent.Category Is Nothing) Then
                   oMaterial = familyComponent.Category.Material
+                  If oMaterial IsNot Nothing Then materialUid = oMaterial.UniqueId
                 End If
               Else
                 Dim oGenericMaterial As Autodesk.Revit.DB.Element = revit.ActiveUIDocument.Document.GetElement(paramMaterial.AsElementId)
@@ -1153,7 +1153,7 @@ Public Class RevitUtil
     If Vector.U >= 0 And Vector.V >= 0 Then
       'angle is in the first quadrant
       angle = angle
-    ElseIf Vector.U < 0 And Vector.V > 0 Then
+    ElseIf Vector.U < 0 And Vector.V >= 0 Then
       'angle is in the second quadrant
       angle = Math.PI - angle
     ElseIf Vector.U <= 0 And Vector.V < 0 Then
