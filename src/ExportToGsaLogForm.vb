@@ -2662,7 +2662,7 @@ Partial Public Class ExportToGsaLogForm
 		Dim strMemDescription As [String] = ""
 		'Export all the points of listOfPoints excepted the last one.
 		For ct As Integer = 0 To arrayPoints.Count - 2
-		Dim iTopoList As New List(Of Integer)
+			Dim iTopoList As New List(Of Integer)
 			' Obtained the point of the beam
 			Dim points As XYZ = arrayPoints(ct)
 			' GsaNodeAt is called without the grid flag, so these nodes are not grid nodes.

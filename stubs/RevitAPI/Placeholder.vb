@@ -1,2 +1,0 @@
-Namespace PlaceholderRevitAPI
-End Namespace

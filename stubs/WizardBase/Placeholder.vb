@@ -1,2 +1,0 @@
-Namespace PlaceholderWizardBase
-End Namespace
