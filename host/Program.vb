@@ -59,7 +59,7 @@ Public Module Program
         If automatic Then
             If res = Result.Succeeded Then trans.Commit() Else trans.RollBack()
         End If
-        If doc.IsModified Then doc.SaveModel()
+        If res = Result.Succeeded Then doc.SaveModel()
         Return res
     End Function
 End Module

@@ -999,7 +999,7 @@ Public Class UpdateFromGsaLogForm
             While i <= (newSections.Count - 1)
                 iSecNum = newSections.Keys.Item(i)
                 secSym = newSections.Item(iSecNum)
-                secSym.uid = secSym.RevitSymboluid()
+                secSym.uid = secSym.RevitSymboluid
                 newSections.Item(iSecNum) = secSym
                 i = i + 1
             End While
