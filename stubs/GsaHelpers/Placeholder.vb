@@ -1,2 +1,0 @@
-Namespace PlaceholderGsaHelpers
-End Namespace
