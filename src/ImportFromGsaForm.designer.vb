@@ -534,9 +534,9 @@ Partial Class ImportFromGsaForm
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.grdMissing)
         Me.GroupBox1.Controls.Add(Me.btnAddmissing)
         Me.GroupBox1.Controls.Add(Me.btnBestGuess)
+        Me.GroupBox1.Controls.Add(Me.grdMissing)
         Me.GroupBox1.Location = New System.Drawing.Point(22, 458)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(1179, 146)

@@ -725,7 +725,7 @@ Public Class ImportFromGsaForm
                 Continue For
             End If
 
-            If ((DotNetHelpers.GsaComUtil.SectionUsage.SECT_USE_BRACE = symbSection.Usage) Or (DotNetHelpers.GsaComUtil.SectionUsage.SECT_USE_UNKNOWN = symbSection.Usage)) Then
+            If ((DotNetHelpers.GsaComUtil.SectionUsage.SECT_USE_BRACE = symbSection.Usage) Or (DotNetHelpers.GsaComUtil.SectionUsage.SECT_USE_UNKNOWN = symbSection.Usage) Or (DotNetHelpers.GsaComUtil.SectionUsage.Disabled = symbSection.Usage)) Then
                 Continue For
             End If
 

@@ -440,20 +440,25 @@ Public Class ImportFromGsaLogForm
         Dim newGridLine As Autodesk.Revit.DB.Grid = Nothing
         If (bIsArc) Then
             Dim x1, y1 As Double
-            x1 = x + Origin.X
-            y1 = y + Origin.Y
+            x1 = x + Origin.X / m_gsaObj.m_cfLength
+            y1 = y + Origin.Y / m_gsaObj.m_cfLength
             newGridLine = CreateGridLine_Arc(x1, y1, dMajor, dMinor, dLen, m_revitObj, m_gsaObj)
         Else
             Dim x1, y1 As Double
             ' The local names are swapped, but the call below passes them back in order.
-            ' CreateGridLine_Line receives x + Origin.X and then y + Origin.Y.
-            y1 = x + Origin.X
-            x1 = y + Origin.Y
+            ' CreateGridLine_Line receives x and then y, each shifted by the origin in GSA
+            ' length, because it scales both by m_cfLength.
+            y1 = x + Origin.X / m_gsaObj.m_cfLength
+            x1 = y + Origin.Y / m_gsaObj.m_cfLength
             newGridLine = CreateGridLine_Line(y1, x1, dLen, dMajor, m_revitObj, m_gsaObj)
         End If
 
         If (newGridLine IsNot Nothing) Then
-            newGridLine.Name = sLabel
+            ' A grid of that name may exist already: the new grid keeps the name Revit gave it.
+            Try
+                newGridLine.Name = sLabel
+            Catch ex As Exception
+            End Try
 
             AppendRtf("Imported GSA Grid Line " + sLabel + " as  Grid " + newGridLine.Name + "\par")
             m_gsaObj.SetSid("GRID_LINE", iGrid, newGridLine.UniqueId)
@@ -511,9 +516,10 @@ Public Class ImportFromGsaLogForm
 
 
     ''' <summary>
-    ''' Imports the child elements of an explicit member. m_sEnt is switched to "EL" for the loop,
-    ''' so ImportGsaEntity reads each child with Elem1d and writes its ID under EL. Every failure is
-    ''' caught inside the loop, so the restore below is always reached.
+    ''' Imports the child elements of an explicit member. m_sEnt and SelType are switched to the
+    ''' elements for the loop, so ImportGsaEntity reads each child with Elem1d, tests its own axis
+    ''' and writes its ID under EL. Every failure is caught inside the loop, so the restore below is
+    ''' always reached.
     ''' </summary>
     Private Sub ImportExplicitElement(iElem As Integer, bCol As Boolean, Optional iParentProp As Integer = -1)
         Dim e As Integer = m_gsaObj.NumElementInMember(iElem)
@@ -525,6 +531,7 @@ Public Class ImportFromGsaLogForm
         sSave = m_sEnt
         If (sSave.Equals("MEMBER")) Then
             m_sEnt = "EL"
+            m_gsaObj.SelType = GsaComUtil.EntType.EntTypeElement
         End If
 
         For k As Integer = 0 To e - 1
@@ -544,6 +551,9 @@ Public Class ImportFromGsaLogForm
         Next
 
         m_sEnt = sSave
+        If (sSave.Equals("MEMBER")) Then
+            m_gsaObj.SelType = GsaComUtil.EntType.EntTypeMember
+        End If
     End Sub
 
     Private Sub ImportGsaEntity(iElem As Integer, _
@@ -673,7 +683,8 @@ Public Class ImportFromGsaLogForm
                 End If
 
                 If (m_gsaObj.IsVertical(iElem, -1)) Then
-                    ' The lower end is always passed first. With equal Z, vpt1 goes first.
+                    ' The lower end is always passed first. With equal Z, vpt1 goes first. The end
+                    ' offsets and releases follow their ends.
                     If (vpt1.Z > vpt0.Z) Then
                         fi = CreateFamilyInstance_Column(True, m_revitObj, fs, m_mapLevels, _
                                                          vpt0 + Origin, vpt1 + Origin, angle, _
@@ -683,7 +694,7 @@ Public Class ImportFromGsaLogForm
                         fi = CreateFamilyInstance_Column(True, m_revitObj, fs, m_mapLevels, _
                                                          vpt1 + Origin, vpt0 + Origin, angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                         longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
                     End If
                     ' Vertical columns are queued for RotateElement, which runs after the document
                     ' regenerates. If creation returned Nothing, fi.Id throws, and the outer Catch
@@ -704,7 +715,7 @@ Public Class ImportFromGsaLogForm
                                                          fs, m_mapLevels, _
                                                          vpt1 + Origin, vpt0 + Origin, angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                         longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
                     End If
                 End If
 
@@ -733,7 +744,7 @@ Public Class ImportFromGsaLogForm
                                                       m_dataBuffer.m_bNoOffset, longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
                 Else
                     fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt1 + Origin, vpt0 + Origin, angle, _
-                                                      m_dataBuffer.m_bNoOffset, longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                      m_dataBuffer.m_bNoOffset, longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
                 End If
 
                 If (fi IsNot Nothing) Then
@@ -761,7 +772,11 @@ Public Class ImportFromGsaLogForm
                     par.[Set](name)
                 End If
 
-                ImportRelease(fi, cardinal, status)
+                If (vpt1.Z > vpt0.Z) Then
+                    ImportRelease(fi, cardinal, status)
+                Else
+                    ImportRelease(fi, status, cardinal)
+                End If
 
                 ' The ID is written under m_sEnt, which is "EL" for the children of an explicit
                 ' member.

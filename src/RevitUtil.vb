@@ -1437,12 +1437,16 @@ Public Class RevitUtil
   End Function
 
   ''' <summary>
-  ''' Each string must be exactly three characters, read in order for MX, MY and MZ; sRelease0
-  ''' sets the start and sRelease1 the end. Otherwise nothing changes.
+  ''' Each string must be exactly three characters, read in order for MX, MY and MZ, or a GSA code
+  ''' of six (X, Y, Z, MX, MY, MZ) whose last three are read; sRelease0 sets the start and sRelease1
+  ''' the end. Otherwise nothing changes.
   ''' </summary>
   Public Shared Sub ImportRelease(ByRef framing As FamilyInstance, ByRef sRelease0 As String, ByRef sRelease1 As String)
     Dim oParam0 As Parameter = Nothing
     Try
+      If (6 = sRelease0.Length And 6 = sRelease1.Length) Then
+        ImportRelease(framing, sRelease0.Substring(3), sRelease1.Substring(3))
+      End If
       If (3 = sRelease0.Length And 3 = sRelease1.Length) Then
         Dim iNum As Integer
         iNum = 0
