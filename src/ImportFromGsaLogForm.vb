@@ -684,7 +684,8 @@ Public Class ImportFromGsaLogForm
 
                 If (m_gsaObj.IsVertical(iElem, -1)) Then
                     ' The lower end is always passed first. With equal Z, vpt1 goes first. The end
-                    ' offsets and releases follow their ends.
+                    ' offsets and releases follow their ends; a reversed member that is not placed
+                    ' by a point gets the opposite angle, as it turns about the reversed axis.
                     If (vpt1.Z > vpt0.Z) Then
                         fi = CreateFamilyInstance_Column(True, m_revitObj, fs, m_mapLevels, _
                                                          vpt0 + Origin, vpt1 + Origin, angle, _
@@ -713,7 +714,7 @@ Public Class ImportFromGsaLogForm
                     Else
                         fi = CreateFamilyInstance_Column(m_gsaObj.IsVertical(iElem, -1), m_revitObj, _
                                                          fs, m_mapLevels, _
-                                                         vpt1 + Origin, vpt0 + Origin, angle, _
+                                                         vpt1 + Origin, vpt0 + Origin, -angle, _
                                                          m_dataBuffer.m_bNoOffset, _
                                                          longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
                     End If
@@ -743,7 +744,7 @@ Public Class ImportFromGsaLogForm
                     fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt0 + Origin, vpt1 + Origin, angle, _
                                                       m_dataBuffer.m_bNoOffset, longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
                 Else
-                    fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt1 + Origin, vpt0 + Origin, angle, _
+                    fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt1 + Origin, vpt0 + Origin, -angle, _
                                                       m_dataBuffer.m_bNoOffset, longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
                 End If
 

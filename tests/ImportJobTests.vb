@@ -54,10 +54,10 @@ Public Class ImportJobTests
     ''' <summary>
     ''' Runs the import on the model with the library beside it: answers the warning, sets the
     ''' options, lets mapping act on the mappings step (after the mapping database is emptied) and
-    ''' finish on the last step, answers a warning about unmapped sections with No, closes the log.
+    ''' finish on the last step, answers the question about unmapped sections when asked to, closes the log.
     ''' </summary>
     Public Shared Function Import(ByVal model As String, ByVal o As Options, Optional ByVal mapping As Action(Of Form) = Nothing,
-                                  Optional ByVal finish As Action(Of Form) = Nothing) As Result
+                                  Optional ByVal finish As Action(Of Form) = Nothing, Optional ByVal unmappedAnswer As String = Nothing) As Result
         Dim dir As String = Path.GetDirectoryName(model)
         Dim script As HostScript = New HostScript().
             Answer("Warning", Sub(f) FindButton(f, "Yes").PerformClick()).
@@ -79,8 +79,10 @@ Public Class ImportJobTests
                                                           End Sub).
             Answer("Import from Pellenex GSA : Mapped Sections", Sub(f)
                                                                      If finish IsNot Nothing Then finish(f)
-                                                                     FindButton(f, "Finish").PerformClick()
+                                                                     ' Clicked once this step is done, so that the next step can answer its question.
+                                                                     f.BeginInvoke(New Action(Sub() FindButton(f, "Finish").PerformClick()))
                                                                  End Sub)
+        If unmappedAnswer IsNot Nothing Then script.Answer("Some sections are not mapped", Sub(f) FindButton(f, unmappedAnswer).PerformClick())
         Return script.CloseLog("Pellenex Log").Run("ImportFromGsa", model, New List(Of String) From {Path.Combine(dir, "lib")})
     End Function
 
@@ -105,8 +107,11 @@ Public Class ImportJobTests
         Dim model As String = CopyData()
         Dim res As Result = Import(model, New Options(),
             Sub(f)
-                ' The beam's section is mapped by the suggested match, the brace's by filling in its row.
-                FindButton(f, "Add suggested match to the mappings table").PerformClick()
+                ' The beam's section is mapped by the suggested match (a button a user can reach,
+                ' not hidden behind the grid of missing sections), the brace's by filling in its row.
+                Dim button As Button = FindButton(f, "Add suggested match to the mappings table")
+                Assert.Same(button, button.Parent.GetChildAtPoint(New Drawing.Point(button.Left + button.Width \ 2, button.Top + button.Height \ 2)))
+                button.PerformClick()
                 Dim row As DataRow = Table(f, "grdFraming").Rows.Find("STD%CHS(mm)%168%8")
                 row(1) = "CHS168x8"
                 row(2) = "CHS"
@@ -128,5 +133,59 @@ Public Class ImportJobTests
             Assert.Contains(rec.Split(","c).Last(), uids)
         Next
         Assert.Contains("translated to CHS>CHS168x8", File.ReadAllText(Path.ChangeExtension(model, "rtf")))
+    End Sub
+
+    <Fact>
+    Public Sub ReversedMemberKeepsOffsetsReleasesAndOrientationAtItsEnds()
+        ' B1 runs from node 4 (x = 10 m, offset 0.1 m, fixed) to node 2 (x = 0, offset 0.2 m,
+        ' released in MY and MZ); Revit gets it from x = 0.
+        Dim model As String = CopyData()
+        Assert.Equal(Result.Succeeded, Import(model, New Options With {.Offsets = True}))
+        Dim b1 As String = Instance(model, "B1")
+        Assert.StartsWith("Line(0,0,", Field(b1, "Curve"))
+        Assert.Equal(0.2 / 0.3048, Double.Parse(Field(b1, "Offset0").Trim("("c, ")"c).Split(","c)(2)), 6)
+        Assert.Equal(0.1 / 0.3048, Double.Parse(Field(b1, "Offset1").Trim("("c, ")"c).Split(","c)(2)), 6)
+        Assert.Equal("1", Field(b1, "A:STRUCTURAL_START_RELEASE_ROTATION_Y"))
+        Assert.Equal("1", Field(b1, "A:STRUCTURAL_START_RELEASE_ROTATION_Z"))
+        Assert.NotEqual("1", Field(b1, "A:STRUCTURAL_END_RELEASE_ROTATION_Z"))
+        Assert.Equal(-15 * Math.PI / 180, Double.Parse(Field(b1, "P:STRUCTURAL_BEND_DIR_ANGLE")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub ExplicitMemberChildIsTestedOnItsOwnAxis()
+        ' The child element is vertical while member 5 (the number it shares) is inclined.
+        Dim model As String = CopyData("NODE,7,10,0,8" & vbLf & "EL,5,1,4 7" & vbLf & "MEMB,7,E1,1,EXPLICIT,STEEL,5" & vbLf)
+        Assert.Equal(Result.Succeeded, Import(model, New Options()))
+        Dim child As String = Records(model, "FamilyInstance").Single(Function(r) Field(r, "Point").StartsWith("(32.8") AndAlso Field(r, "Level") <> Field(Instance(model, "C2"), "Level"))
+        Assert.Equal("Column", Field(child, "Structural"))
+        Assert.EndsWith("," & Field(child, "UniqueId"), File.ReadAllLines(Path.ChangeExtension(model, "gwb")).Single(Function(l) l.StartsWith("EL,5,")))
+    End Sub
+
+    <Fact>
+    Public Sub AlignedGridsMeetTheMembersAtTheBasePoint()
+        Dim model As String = CopyData()
+        File.AppendAllText(model, "BasePoint Id=2 East=10 North=5 Elevation=2" & vbLf)
+        Assert.Equal(Result.Succeeded, Import(model, New Options With {.Align = True}))
+        Assert.StartsWith("Line(10,5,0)", Field(Records(model, "Grid")(0), "Curve"))
+        Assert.Equal("(10,5,2)", Field(Instance(model, "C1"), "Point"))
+    End Sub
+
+    <Fact>
+    Public Sub TakenGridNameDoesNotStopTheImport()
+        Dim model As String = CopyData()
+        File.AppendAllText(model, "Grid Id=3 Name=A Curve=Line(0,-5,0)(0,40,0)" & vbLf)
+        Assert.Equal(Result.Succeeded, Import(model, New Options()))
+        Assert.Equal(4, Records(model, "Grid").Length)
+        Assert.Equal(6, Records(model, "FamilyInstance").Length)
+        Assert.Contains("Imported GSA Grid Line A as  Grid ", File.ReadAllText(Path.ChangeExtension(model, "rtf")))
+    End Sub
+
+    <Fact>
+    Public Sub SectionOfColumnsAndBeamsDoesNotStopFinish()
+        ' Section 4 is used by a vertical and a level member, so it is Disabled.
+        Dim model As String = CopyData("PROP_SEC,4,Both,1,STD%R(mm)%200%200" & vbLf & "MEMB,7,D1,4,COLUMN,STEEL,3 4" & vbLf & "MEMB,8,D2,4,BEAM,STEEL,1 3" & vbLf)
+        Assert.Equal(Result.Succeeded, Import(model, New Options()))
+        Assert.Equal(6, Records(model, "FamilyInstance").Length)
+        Assert.DoesNotContain(Records(model, "FamilyInstance"), Function(r) Field(r, "P:ALL_MODEL_MARK").StartsWith("D"))
     End Sub
 End Class
