@@ -88,14 +88,35 @@ Namespace mappingsDataSetTableAdapters
             End Set
         End Property
 
-        ''' <summary>Reads every row of the database table into table; returns the number of rows read.</summary>
+        ''' <summary>
+        ''' Reads every row of the database table into table (a row with a description already
+        ''' there replaces it); returns the number of rows read.
+        ''' </summary>
         Public Function Fill(ByVal table As DataTable) As Integer
+            Dim read As New DataTable()
+            Using adapter As SQLiteDataAdapter = NewAdapter()
+                adapter.Fill(read)
+            End Using
             If m_clearBeforeFill Then
                 table.Clear()
             End If
-            Using adapter As SQLiteDataAdapter = NewAdapter()
-                Return adapter.Fill(table)
-            End Using
+            ' The rows go in with the table's list events held back. Before the held-back reset is
+            ' let out, renaming a column makes bound lists (a BindingSource and its grid) reread the
+            ' rows without moving their position: under Mono a grid whose list turns from empty to
+            ' filled by a plain reset first moves onto its new-row line and then shows no rows.
+            table.BeginLoadData()
+            Try
+                For Each row As DataRow In read.Rows
+                    table.LoadDataRow(row.ItemArray, True)
+                Next
+                Dim first As DataColumn = table.Columns(0)
+                Dim name As String = first.ColumnName
+                first.ColumnName = name & "_"
+                first.ColumnName = name
+            Finally
+                table.EndLoadData()
+            End Try
+            Return read.Rows.Count
         End Function
 
         ''' <summary>

@@ -8,11 +8,12 @@ Namespace WizardBase
 
     ''' <summary>
     ''' A wizard: shows its WizardSteps one at a time under a header band with the current step's
-    ''' title, subtitle and icon, above a bar of Help, Eula, Back, Next and Cancel buttons. Next
-    ''' raises NextButtonClick and then moves one step on unless the handler cancels; on the last
-    ''' step it reads Finish and raises only FinishButtonClick. Back raises BackButtonClick and then
-    ''' moves one step back unless cancelled; moving to a step turns Back off on the first step and
-    ''' on elsewhere. Cancel and Help only raise their events.
+    ''' title, subtitle and icon (no band when the step has none of them), above a bar of Help,
+    ''' Eula, Back, Next and Cancel buttons. Next raises NextButtonClick and then moves one step on
+    ''' unless the handler cancels; on the last step it reads Finish and raises only
+    ''' FinishButtonClick. Back raises BackButtonClick and then moves one step back unless
+    ''' cancelled; moving to a step turns Back off on the first step and on elsewhere. Cancel and
+    ''' Help only raise their events.
     ''' </summary>
     Public Class WizardControl
         Inherits UserControl
@@ -269,6 +270,7 @@ Namespace WizardBase
             UpdateButtons()
         End Sub
 
+        ''' <summary>Shows the current step's title, subtitle and icon; a step with none of them gets no header band.</summary>
         Private Sub UpdateHeader()
             If m_current Is Nothing Then
                 m_titleLabel.Text = ""
@@ -279,6 +281,7 @@ Namespace WizardBase
                 m_subtitleLabel.Text = m_current.Subtitle
                 m_iconBox.Image = m_current.Icon
             End If
+            m_header.Visible = m_titleLabel.Text <> "" OrElse m_subtitleLabel.Text <> "" OrElse m_iconBox.Image IsNot Nothing
         End Sub
 
         Private Function IsLastStep() As Boolean
