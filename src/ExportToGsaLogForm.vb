@@ -1096,6 +1096,10 @@ Partial Public Class ExportToGsaLogForm
 
 					f_startingAngle = RevitUtil.VectorRTheta(ele_arc.Center, ele_arc.GetEndPoint(0), gridStartAngle)
 					f_endAngle = RevitUtil.VectorRTheta(ele_arc.Center, ele_arc.GetEndPoint(1), gridEndAngle)
+					' theta2 runs on from theta1 the way the arc turns (anticlockwise about an upward
+					' normal), so that the mean of the two angles lies on the arc.
+					If ele_arc.Normal.Z > 0 AndAlso gridEndAngle < gridStartAngle Then gridEndAngle += 2 * Math.PI
+					If ele_arc.Normal.Z < 0 AndAlso gridEndAngle > gridStartAngle Then gridEndAngle -= 2 * Math.PI
 
 					f_radius = ele_arc.Radius
 
@@ -1106,13 +1110,12 @@ Partial Public Class ExportToGsaLogForm
 				' This is the default number for a new grid line; it is replaced by the
 				' existing number when the grid UniqueId is found.
 				iLine = m_gsaObj.HighestGridLine() + 1
-				' The radius is rounded to a whole unit and the angles to whole degrees before
-				' comparing; for example, 5.3 becomes 5 and 44.6° becomes 45. The origin is
-				' rounded to RoundPrecision decimals.
-				f_radius = Math.Round(f_radius * m_cfLenLarge)
+				' The radius or length, the origin and the angles (in degrees) are rounded to
+				' RoundPrecision decimals before comparing.
+				f_radius = Math.Round(f_radius * m_cfLenLarge, RoundPrecision)
 				gridOrigin = New UV(Math.Round(gridPosition.U * m_cfLenLarge, RoundPrecision), Math.Round(gridPosition.V * m_cfLenLarge, RoundPrecision))
-				gridStartAngle = Math.Round(gridStartAngle * 180.0 / Math.PI)
-				gridEndAngle = Math.Round(gridEndAngle * 180.0 / Math.PI)
+				gridStartAngle = Math.Round(gridStartAngle * 180.0 / Math.PI, RoundPrecision)
+				gridEndAngle = Math.Round(gridEndAngle * 180.0 / Math.PI, RoundPrecision)
 
 				' Unique Id of this element will be used as the GSA grid axis SID
 				' Determine whether GSA grid axis already exists for this element
@@ -1128,8 +1131,6 @@ Partial Public Class ExportToGsaLogForm
 					m_gsaObj.GridLine(iLine, sGsaName, bGsaArc, sGsaUID, dGsaU, dGsaV, dGsaRadius, dGsaStartAngle, dGsaEndAngle)
 
 					' Any change in name, type, origin, radius or angles rewrites the line.
-					' Because radius and angles are whole numbers, their tolerances only
-					' absorb representation error.
 					If sGrdLineName <> sGsaName _
 						Or bIsArc <> bGsaArc _
 						Or Not Utils.IsApproxEqual(gridOrigin.U, dGsaU, 0.001) _
@@ -1454,6 +1455,8 @@ Partial Public Class ExportToGsaLogForm
 		m_SectionMap.TryGetValue(iSection, symSec)
 
 		If (symSec IsNot Nothing) Then
+			' The number edited in ExportMappingForm is the one the section is written under.
+			iSection = SectionNum(symSec)
 			Dim sElemestUId As String
 			Dim mat As GsaComUtil.MembMat
 
@@ -1734,6 +1737,7 @@ Partial Public Class ExportToGsaLogForm
 			m_SectionMap.TryGetValue(iSection, symSec)
 
 			If (symSec IsNot Nothing) Then
+				iSection = SectionNum(symSec)
 				Dim sComKey As String = ""
 				sComKey = familyComponent.UniqueId
 				Dim mat As GsaComUtil.MembMat

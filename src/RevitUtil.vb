@@ -1135,7 +1135,7 @@ Public Class RevitUtil
   End Function
 
   ''' <summary>
-  ''' Returns the plan length rounded to a whole number with banker's rounding (2.5 gives 2). Sets
+  ''' Returns the plan length. Sets
   ''' angle to the plan direction in radians, measured counterclockwise from +X. Example: (0,0) to
   ''' (-3,4) gives length 5 and angle π - asin(0.8) ≈ 2.214. Coincident points make length 0 and
   ''' the angle NaN.
@@ -1164,7 +1164,7 @@ Public Class RevitUtil
       angle = 2 * (Math.PI) - angle
     End If
 
-    Return (Math.Round(length))
+    Return (length)
 
   End Function
   ''' <summary>

@@ -262,6 +262,13 @@ Namespace Autodesk.Revit.DB
             End Get
         End Property
 
+        ''' <summary>The arc's axis: it turns anticlockwise from end 0 to end 1 about it.</summary>
+        Public ReadOnly Property Normal As XYZ
+            Get
+                Return m_xAxis.Cross(m_yAxis)
+            End Get
+        End Property
+
         ''' <summary>The point at the given fraction of the sweep.</summary>
         Private Function Evaluate(ByVal t As Double) As XYZ
             Dim ang As Double = m_sweep * t
