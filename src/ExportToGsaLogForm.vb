@@ -3383,7 +3383,8 @@ Partial Public Class ExportToGsaLogForm
 		Dim sComponentKey As String
 		Dim symProp As Symbol2dProp
 
-		For Each symProp In m_list2dSymbols.Values
+		' The properties are written in the order of the numbers MapProperties reserved for the areas.
+		For Each symProp In m_list2dSymbols.Values.OrderBy(Function(p) p.GsaPropNum)
 			' Types that are neither floor nor wall keep a thickness of 1.0 and the Slab type.
 			dThick = 1.0
 			eType = GsaComUtil.ElemType.Slab
