@@ -73,9 +73,8 @@ Public Class ExportMappingForm
                 ' If a row's values fail to convert, that map entry is left unchanged and the loop
                 ' moves on to the next row.
                 Try
-                    ' Column 0 is read as a 1-based position in the sorted keys, so "3" selects
-                    ' Keys(2).
-                    usedId = m_SectionMap.Keys(Convert.ToInt32(Me.grdExportMapping.Rows(idxRow).Cells(0).Value) - 1)
+                    ' Column 0 holds the section map key that FillData wrote.
+                    usedId = Convert.ToInt32(Me.grdExportMapping.Rows(idxRow).Cells(0).Value)
                     m_SectionMap(usedId).GsaSecNum = Convert.ToInt32(Me.grdExportMapping.Rows(idxRow).Cells(1).Value.ToString)
                     m_SectionMap(usedId).GsaSecName = Me.grdExportMapping.Rows(idxRow).Cells(2).Value.ToString
                     m_SectionMap(usedId).GsaDesc = Me.grdExportMapping.Rows(idxRow).Cells(3).Value.ToString
