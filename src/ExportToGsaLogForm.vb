@@ -2570,6 +2570,9 @@ Partial Public Class ExportToGsaLogForm
 			' none, and a new one is created.
 			iElem = ElementNum(sID)
 			If 0 <> iElem Then
+				' Each entity is matched once, so the segments of one Revit element take the
+				' successive entities that carry its SID.
+				m_listElements.Remove(iElem)
 				Dim iGsaTopo As List(Of Integer)
 				Dim gsaMat As GsaComUtil.MembMat
 				Dim dGsaRadius As Double = 0.0
@@ -2739,6 +2742,7 @@ Partial Public Class ExportToGsaLogForm
 			iOrNode = GsaNodeAt(geometPt)
 
 			For i1 As Integer = 0 To arrayPoints.Count - 3
+				iTopoList = New List(Of Integer)
 				' Obtained the point of the beam
 				Dim iPt As XYZ = arrayPoints(i1)
 				iTopoList.Add(GsaNodeAt(iPt))
