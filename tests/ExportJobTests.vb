@@ -165,4 +165,21 @@ Public Class ExportJobTests
         Assert.EndsWith("00e", RecNum(gwb, "PROP_SEC", brace).Last())
         Assert.Contains("UB", RecNum(gwb, "PROP_SEC", beam).Last())
     End Sub
+
+    <Fact>
+    Public Sub CurvedBeamOnTheAnalysisLayerSyncsSegmentBySegment()
+        Dim model As String = CopyModel()
+        Edit(model, "FloorType Id=30", "FamilyInstance Id=24 Symbol=12 Structural=Beam Level=2 Curve=Arc(0,32.81,13.1234)(32.81,32.81,13.1234)(16.405,49.215,13.1234)" & vbLf & "FloorType Id=30")
+        Dim analysis As Action(Of Form) = Sub(f) HostScript.Find(Of RadioButton)(f, "elementsLayerRadioButton").Checked = True
+        Dim gwb As String() = Export(model, analysis)
+        Dim arc As String() = gwb.Where(Function(l) l.StartsWith("EL,") AndAlso l.EndsWith("018")).ToArray()
+        Assert.True(arc.Length > 2)
+        Assert.All(arc, Sub(l) Assert.Equal(2, l.Split(","c)(3).Split(" "c).Length))
+        Dim again As String() = Export(model, Sub(f)
+                                                  analysis(f)
+                                                  HostScript.Find(Of CheckBox)(f, "syncGsaCheckBox").Checked = True
+                                              End Sub)
+        Assert.Equal(gwb.Where(Function(l) l.StartsWith("EL,")), again.Where(Function(l) l.StartsWith("EL,")))
+        Assert.Contains("List of modified members/elements: None", File.ReadAllText(Path.ChangeExtension(model, "rtf")))
+    End Sub
 End Class
