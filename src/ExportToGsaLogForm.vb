@@ -3087,11 +3087,11 @@ Partial Public Class ExportToGsaLogForm
 
 			If String.IsNullOrEmpty(sDesc) Then
 				' As a last resort, an explicit section is written with only the area "A",
-				' taken as stored without the section length factor.
+				' converted to section units squared.
 				sDesc = "EXP"
 				param = RevitUtil.ParameterFromName("A", symbol.Parameters.ForwardIterator)
 				If Not param Is Nothing Then
-					dArea = param.AsDouble()
+					dArea = param.AsDouble() * m_cfLenSections * m_cfLenSections
 				End If
 
 				sPara = "\cf6 "
