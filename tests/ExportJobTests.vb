@@ -182,4 +182,16 @@ Public Class ExportJobTests
         Assert.Equal(gwb.Where(Function(l) l.StartsWith("EL,")), again.Where(Function(l) l.StartsWith("EL,")))
         Assert.Contains("List of modified members/elements: None", File.ReadAllText(Path.ChangeExtension(model, "rtf")))
     End Sub
+
+    <Fact>
+    Public Sub ExplicitSectionAreaIsInSectionUnits()
+        Dim model As String = CopyModel()
+        Edit(model, "FloorType Id=30", "Family Id=54 Name=Odd Category=OST_StructuralFraming" & vbLf &
+             "FamilySymbol Id=55 Family=54 Name=Whatever P:STRUCTURAL_MATERIAL_PARAM=8 P:A=0.1" & vbLf &
+             "FamilyInstance Id=58 Symbol=55 Structural=Beam Level=2 Curve=Line(0,20,13.1234)(32.81,20,13.1234)" & vbLf & "FloorType Id=30")
+        Dim sec As String() = Rec(Export(model), "PROP_SEC", "037")
+        Assert.Equal("EXP", sec(4))
+        ' 0.1 ft² is 9290.304 mm².
+        Assert.Equal(9290.304, Double.Parse(sec(9)), 2)
+    End Sub
 End Class
