@@ -168,7 +168,6 @@ Public Class ExportMappingForm
 
     ' Event handler for Cancel button
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        GetData()
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub

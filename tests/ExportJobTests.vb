@@ -27,7 +27,8 @@ Public Class ExportJobTests
     End Function
 
     ''' <summary>Exports mapping sections by the description shared parameter; the action answers ExportMappingForm.</summary>
-    Private Shared Function ExportByDesc(ByVal model As String, ByVal sync As Boolean, ByVal mapping As Action(Of DataGridView)) As String()
+    Private Shared Function ExportByDesc(ByVal model As String, ByVal sync As Boolean, ByVal mapping As Action(Of DataGridView),
+                                         Optional ByVal button As String = "btnOK") As String()
         Dim res As Result = New HostScript().
             Answer("Export to Pellenex GSA", Sub(f)
                                                  HostScript.Find(Of CheckBox)(f, "openGsaSessionCheckBox").Checked = False
@@ -37,7 +38,7 @@ Public Class ExportJobTests
                                              End Sub).
             Answer("ExportMappingForm", Sub(f)
                                             mapping(HostScript.Find(Of DataGridView)(f, "grdExportMapping"))
-                                            HostScript.Find(Of Button)(f, "btnOK").PerformClick()
+                                            HostScript.Find(Of Button)(f, button).PerformClick()
                                         End Sub).
             CloseLog("Export to Pellenex GSA - Log").
             Run("ExportToGsa", model)
@@ -139,14 +140,22 @@ Public Class ExportJobTests
     <Fact>
     Public Sub SectionNumberEditedInTheMappingFormReachesTheMembers()
         Dim model As String = DescModel()
-        Dim gwb As String() = ExportByDesc(model, False, Sub(g)
-                                                             Dim row As DataGridViewRow = g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "2")
-                                                             row.Cells(1).Value = "3"
-                                                         End Sub)
+        Dim gwb As String() = ExportByDesc(model, False, AddressOf BeamToSection3)
         Assert.Equal("3", Rec(gwb, "MEMB", "016")(3))
         For Each m As String In gwb.Where(Function(l) l.StartsWith("MEMB,"))
             Assert.NotNull(RecNum(gwb, "PROP_SEC", m.Split(","c)(3)))
         Next
+    End Sub
+
+    Private Shared Sub BeamToSection3(ByVal g As DataGridView)
+        g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "2").Cells(1).Value = "3"
+    End Sub
+
+    <Fact>
+    Public Sub MappingFormCancelDropsTheEdits()
+        Dim gwb As String() = ExportByDesc(DescModel(), False, AddressOf BeamToSection3, "btnCancel")
+        Assert.Equal("2", Rec(gwb, "MEMB", "016")(3))
+        Assert.Equal(3, Count(gwb, "PROP_SEC"))
     End Sub
 
     <Fact>
