@@ -506,7 +506,7 @@ Public Class UpdateFromGsaLogForm
 
         'are these material attributes being used?
         bRet = m_gsaObj.Material(iMat, sMatName, sCodeName, sMatType, dE, dNu, dG, dRho, _
-                           dAlF, dUlt, dFatTCd, dFatThr, dFatSlope, dYld)
+                           dAlF, dYld, dFatTCd, dFatThr, dFatSlope, dUlt)
 
         ' GSA values are read before the Try, so a failed read returns False without touching
         ' the Revit material.
@@ -518,11 +518,10 @@ Public Class UpdateFromGsaLogForm
             '[either from GSA or from custom units Imperial/Metric]
 
             ' Youngs Modulus
-            dE *= 3.28
+            dE *= 0.3048
             ' Each property is written only when it differs by more than its tolerance, so
-            ' unchanged materials are not modified. dE and dRho are first multiplied by 3.28,
-            ' so 200 becomes 656. The shear modulus, expansion coefficient and yield stress
-            ' are compared as read.
+            ' unchanged materials are not modified. Stresses are read in N/m² and become
+            ' Revit's kg/(ft·s²) (× 0.3048), the density kg/m³ becomes kg/ft³ (÷ 35.31).
             If Utils.IsApproxEqual(dE, matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_YOUNG_MOD1).AsDouble, 1) = False Then
                 matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_YOUNG_MOD1).Set(dE)
             End If
@@ -535,12 +534,13 @@ Public Class UpdateFromGsaLogForm
             End If
 
             'Shear Modulus
+            dG *= 0.3048
             If Utils.IsApproxEqual(dG, matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_SHEAR_MOD1).AsDouble, 1) = False Then
                 matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_SHEAR_MOD1).Set(dG)
             End If
 
             'Density
-            dRho *= 3.28
+            dRho /= 35.31
             If Utils.IsApproxEqual(dRho, matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_UNIT_WEIGHT).AsDouble, 1) = False Then
                 matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_UNIT_WEIGHT).Set(dRho)
             End If
@@ -551,6 +551,7 @@ Public Class UpdateFromGsaLogForm
             End If
 
             'Minimum Yield Stress 
+            dYld *= 0.3048
             If Utils.IsApproxEqual(dYld, matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_MINIMUM_YIELD_STRESS).AsDouble, 1) = False Then
                 matObj.Parameter(BuiltInParameter.PHY_MATERIAL_PARAM_MINIMUM_YIELD_STRESS).Set(dYld)
             End If
@@ -1337,6 +1338,8 @@ Public Class UpdateFromGsaLogForm
             Return False
 
         End If
+        theta1 *= Math.PI / 180.0
+        theta2 *= Math.PI / 180.0
 
         'find grid line by UID
         Dim grid As Autodesk.Revit.DB.Grid = CType(m_revitObj.ActiveUIDocument.Document.GetElement(sRevitGridName), Autodesk.Revit.DB.Grid)
@@ -1370,7 +1373,7 @@ Public Class UpdateFromGsaLogForm
 
         End If
 
-        Dim bModified As Boolean = False
+        Dim iUpdated As Integer = m_numGridLineUpdated
 
         ' For straight lines, the value read into rad is passed as the line length, as in
         ' CreateGrid.
@@ -1379,6 +1382,7 @@ Public Class UpdateFromGsaLogForm
         ElseIf TypeOf grid.Curve Is Arc Then
             UpdateGridLine_Arc(x0, y0, theta1, theta2, rad, grid)
         End If
+        Dim bModified As Boolean = m_numGridLineUpdated > iUpdated
 
         If bModified = True Then
             AppendRtf("Grid " & grid.Name & " has been updated. \par")
@@ -1503,6 +1507,7 @@ Public Class UpdateFromGsaLogForm
                 vector = pstart - line.GetEndPoint(0)
 
                 grid.Location.Move(vector)
+                m_numGridLineUpdated = m_numGridLineUpdated + 1
 
             Catch ex As Exception
 
@@ -1549,8 +1554,7 @@ Public Class UpdateFromGsaLogForm
         pointEnd = pointEnd * m_gsaObj.m_cfLength
 
         ' As for straight grids, only the start point is compared and the arc is only
-        ' translated, so a changed radius or sweep is not applied. m_numGridLineUpdated is
-        ' incremented only here.
+        ' translated, so a changed radius or sweep is not applied.
         Dim arc As Autodesk.Revit.DB.Arc = CType(grid.Curve, Autodesk.Revit.DB.Arc)
 
 
@@ -2725,10 +2729,10 @@ Public Class UpdateFromGsaLogForm
 
 
         If Not m_dataBuffer.m_bNoOffset Then
-            linecompared = RevitUtil.UpdateImpotrOffSet(column, pStratOffset, pEndOffset)
+            linecompared = RevitUtil.UpdateImpotrOffSet(column, pStratOffset, pEndOffset) Or linecompared
         End If
 
-        linecompared = RevitUtil.UpdateImpotrOrientation(m_revitObj, column, dBeta)
+        linecompared = RevitUtil.UpdateImpotrOrientation(m_revitObj, column, dBeta) Or linecompared
 
         If linecompared Then
             m_numColsUpdated = m_numColsUpdated + 1
@@ -2849,10 +2853,10 @@ Public Class UpdateFromGsaLogForm
         End If
 
         If Not m_dataBuffer.m_bNoOffset Then
-            linecompared = RevitUtil.UpdateImpotrOffSet(column, pStratOffset, pEndOffset)
+            linecompared = RevitUtil.UpdateImpotrOffSet(column, pStratOffset, pEndOffset) Or linecompared
         End If
 
-        linecompared = RevitUtil.UpdateImpotrOrientation(m_revitObj, column, dBeta)
+        linecompared = RevitUtil.UpdateImpotrOrientation(m_revitObj, column, dBeta) Or linecompared
 
         If linecompared Or bLevelChanged Then
 

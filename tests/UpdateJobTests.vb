@@ -1,0 +1,127 @@
+Imports System.Data.SQLite
+Imports System.Globalization
+Imports Autodesk.Revit.UI
+
+''' <summary>The update job: a model exported to GSA, the GSA file edited by hand, then UpdateFromGsa.</summary>
+Public Class UpdateJobTests
+
+    ''' <summary>A model exported with shared parameters, and a library folder with the UB family.</summary>
+    Private Shared Function ExportedModel() As String
+        Dim model As String = ExportJobTests.CopyModel()
+        ExportJobTests.Export(model, Sub(f) HostScript.Find(Of CheckBox)(f, "ChkShared").Checked = True)
+        Dim libDir As String = Path.Combine(Path.GetDirectoryName(model), "lib")
+        Directory.CreateDirectory(libDir)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "UB.rfa"), Path.Combine(libDir, "UB.rfa"))
+        Return model
+    End Function
+
+    ''' <summary>Replaces the GSA record that starts with the key ("MEMB,3,") by the edit of its fields, or drops it.</summary>
+    Private Shared Sub EditGsa(ByVal model As String, ByVal key As String, ByVal edit As Func(Of String(), String))
+        Dim gwb As String = Path.ChangeExtension(model, "gwb")
+        Dim lines As New List(Of String)
+        For Each l As String In File.ReadAllLines(gwb)
+            If l.StartsWith(key) Then l = edit(l.Split(","c))
+            If l IsNot Nothing Then lines.Add(l)
+        Next
+        File.WriteAllLines(gwb, lines)
+    End Sub
+
+    Private Shared Function SetField(ByVal i As Integer, ByVal value As String) As Func(Of String(), String)
+        Return Function(f)
+                   f(i) = value
+                   Return String.Join(",", f)
+               End Function
+    End Function
+
+    ''' <summary>Runs the update with the options set by the action, mapping new sections by best guess.</summary>
+    Private Shared Function Update(ByVal model As String, Optional ByVal options As Action(Of Form) = Nothing, Optional ByVal mapping As Boolean = True) As String
+        Dim script As New HostScript()
+        script.Answer("Warning", Sub(f) f.AcceptButton.PerformClick()).
+            Answer("Update from Pellenex GSA", Sub(f)
+                                                   HostScript.Find(Of TextBox)(f, "TextBox_Tolerance").Text = "10"
+                                                   If options IsNot Nothing Then options(f)
+                                                   HostScript.Find(Of Button)(f, "okButton").PerformClick()
+                                               End Sub)
+        If mapping Then
+            script.Answer("Import from Pellenex GSA : Mappings", Sub(f)
+                                                                     HostScript.Find(Of Button)(f, "btnBestGuess").PerformClick()
+                                                                     WizardButton(f, "Next >").PerformClick()
+                                                                 End Sub).
+                Answer("Import from Pellenex GSA : Mapped Sections", Sub(f) WizardButton(f, "Finish").PerformClick())
+        End If
+        Dim res As Result = script.CloseLog("Update from Pellenex GSA - Log").
+            Run("UpdateFromGsa", model, {Path.Combine(Path.GetDirectoryName(model), "lib")})
+        Assert.Equal(Result.Succeeded, res)
+        Return File.ReadAllText(Path.ChangeExtension(model, "rtf"))
+    End Function
+
+    Private Shared Function WizardButton(ByVal f As Form, ByVal text As String) As Button
+        Return AllControls(f).OfType(Of Button)().First(Function(b) b.Text = text AndAlso b.Visible)
+    End Function
+
+    Private Shared Iterator Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each d As Control In AllControls(child)
+                Yield d
+            Next
+        Next
+    End Function
+
+    ''' <summary>The model file's record of the kind with the id.</summary>
+    Private Shared Function Record(ByVal model As String, ByVal kind As String, ByVal id As Integer) As String
+        Return File.ReadAllLines(model).FirstOrDefault(Function(l) l.StartsWith(kind & " Id=" & id & " "))
+    End Function
+
+    ''' <summary>The number in the record's field.</summary>
+    Private Shared Function Number(ByVal record As String, ByVal key As String) As Double
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(record, " " & key & "=\(?([-0-9.E+]+)")
+        Return Double.Parse(m.Groups(1).Value, CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>Removes the mapping rows for the descriptions, so that best guess adds them again.</summary>
+    Private Shared Sub ClearMapping(ParamArray descs As String())
+        Dim db As String = New Pellenex.Gsa.DotNetHelpers.GsaComUtil().MappingPath
+        Using cn As New SQLiteConnection("data source= " & db)
+            cn.Open()
+            For Each d As String In descs
+                For Each t As String In {"GsRvt_Framing", "GsRvt_Columns"}
+                    Using cmd As New SQLiteCommand("DELETE FROM " & t & " WHERE GSA_Section_Description=@d", cn)
+                        cmd.Parameters.AddWithValue("@d", d)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                Next
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFollowsTheGsaFile()
+        Dim model As String = ExportedModel()
+        ClearMapping("CAT UB UB356x171x45")
+        EditGsa(model, "NODE,3,", Function(f) "NODE,3,11,0,0,0")
+        EditGsa(model, "NODE,4,", Function(f) "NODE,4,11,0,4.00001341120366,0")
+        EditGsa(model, "PROP_SEC,3,", Function(f) String.Join(",", f) & vbLf & "PROP_SEC,4,UB356,2,CAT UB UB356x171x45,BEAM,,ROLLED,0,0,")
+        EditGsa(model, "MEMB,3,", SetField(3, "4"))
+        EditGsa(model, "MEMB,4,", Function(f) "MEMB,5,,2,BEAM,STEEL,2 6,0,0,FFFFFF,FFFFFF,0 0 0,0 0 0,0,")
+        EditGsa(model, "GRID_PLANE,2,", SetField(4, "4.5"))
+        EditGsa(model, "GRID_LINE,2,", SetField(4, "11"))
+        EditGsa(model, "MAT,2,", SetField(4, "200000000000"))
+        Dim log As String = Update(model)
+
+        Dim ft As Double = 1 / 0.3048
+        Assert.Equal(11 * ft, Number(Record(model, "FamilyInstance", 21), "Point"), 3)
+        Assert.Contains("Symbol=", Record(model, "FamilyInstance", 22))
+        Dim ub356 As String = File.ReadAllLines(model).First(Function(l) l.StartsWith("FamilySymbol") AndAlso l.Contains("Name=UB356x171x45"))
+        Assert.Contains("Symbol=" & Number(ub356, "Id") & " ", Record(model, "FamilyInstance", 22))
+        Assert.Null(Record(model, "FamilyInstance", 23))
+        Assert.Equal(4.5 * ft, Number(Record(model, "Level", 2), "Elevation"), 3)
+        Assert.Contains("Line(" & (11 * ft).ToString(CultureInfo.InvariantCulture).Substring(0, 6), Record(model, "Grid", 4))
+        Assert.InRange(Number(Record(model, "PropertySetElement", 7), "E"), 60959000000.0, 60961000000.0)
+        Assert.Equal(1, File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance") AndAlso l.Contains("(0,32.81")))
+        Assert.Contains("Number of Revit columns updated: 2", log)
+        Assert.Contains("Grid B has been updated", log)
+        Assert.Contains("Imported 1 new framing members", log)
+        Assert.Contains("List of deleted elements/members that caused the Revit objects to be updated:  4", log)
+    End Sub
+End Class
