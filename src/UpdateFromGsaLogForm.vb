@@ -1052,6 +1052,8 @@ Public Class UpdateFromGsaLogForm
         Dim iMaxGridPlane As Integer = m_gsaObj.HighestGridPlane()
 
         GridPlaneCount = 0
+        ' LevelUniqueName looks up the names of the levels already in the model.
+        MapLevels()
 
         For iGrid As Integer = 1 To iMaxGridPlane
 
@@ -1107,6 +1109,7 @@ Public Class UpdateFromGsaLogForm
 
     Private Sub MapLevels()
 
+        m_mapLevels.Clear()
         Dim retElements As Autodesk.Revit.DB.FilteredElementCollector =
                  New FilteredElementCollector(m_revitObj.ActiveUIDocument.Document)
         retElements.OfClass(GetType(Level))
@@ -1821,11 +1824,10 @@ Public Class UpdateFromGsaLogForm
             End If
         Next
 
-        'Reprocess map
-        m_LevelMap.Clear()
-        ' The map is rebuilt from the set collected by SetSelection, which is not collected
-        ' again after these deletions.
-        m_LevelMap = RevitUtil.GetLevelInstanceMap(m_allElements)
+        'Reprocess map: the set and its maps are collected again, without the elements deleted
+        'with these levels
+        m_allElements = New ElementSet
+        SetSelection()
     End Sub
 
     ''' <summary>
@@ -1880,8 +1882,8 @@ Public Class UpdateFromGsaLogForm
         Next
 
         'Reprocess map
-        m_GridMap.Clear()
-        m_GridMap = RevitUtil.GetGridInstanceMap(m_allElements)
+        m_allElements = New ElementSet
+        SetSelection()
 
     End Sub
 

@@ -119,9 +119,84 @@ Public Class UpdateJobTests
         Assert.Contains("Line(" & (11 * ft).ToString(CultureInfo.InvariantCulture).Substring(0, 6), Record(model, "Grid", 4))
         Assert.InRange(Number(Record(model, "PropertySetElement", 7), "E"), 60959000000.0, 60961000000.0)
         Assert.Equal(1, File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance") AndAlso l.Contains("(0,32.81")))
-        Assert.Contains("Number of Revit columns updated: 2", log)
-        Assert.Contains("Grid B has been updated", log)
         Assert.Contains("Imported 1 new framing members", log)
         Assert.Contains("List of deleted elements/members that caused the Revit objects to be updated:  4", log)
+    End Sub
+
+    <Fact>
+    Public Sub OffsetsActWhenTicked()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MEMB,3,", Function(f)
+                                      f(11) = "0 0 0.1"
+                                      f(12) = "0 0 0.2"
+                                      Return String.Join(",", f)
+                                  End Function)
+        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkOffset").Checked = True, False)
+        Dim beam As String = Record(model, "FamilyInstance", 22)
+        Assert.Contains("Offset0=(0,0,0.328", beam)
+        Assert.Contains("Offset1=(0,0,0.656", beam)
+    End Sub
+
+    <Fact>
+    Public Sub AlignmentMovesNewMembersByTheBasePoint()
+        Dim model As String = ExportedModel()
+        File.WriteAllLines(model, File.ReadAllLines(model).Select(Function(l) If(l.StartsWith("BasePoint"), l.Replace("East=0", "East=10"), l)))
+        EditGsa(model, "MEMB,4,", Function(f) "MEMB,5,,2,BEAM,STEEL,2 6,0,0,FFFFFF,FFFFFF,0 0 0,0 0 0,0,")
+        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkAlign").Checked = True, False)
+        Assert.Contains("Curve=Line(10,0,13.12", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
+    End Sub
+
+    <Fact>
+    Public Sub MaterialValuesAreReadFromTheirSlotsInRevitUnits()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MAT,2,", Function(f)
+                                     f(4) = "200000000000"
+                                     f(9) = "275000000"
+                                     Return String.Join(",", f)
+                                 End Function)
+        Update(model, Nothing, False)
+        Dim steel As String = Record(model, "PropertySetElement", 7)
+        Assert.InRange(Number(steel, "Fy"), 83819000.0, 83821000.0)
+        Assert.InRange(Number(steel, "G"), 24618000000.0, 24619000000.0)
+        Assert.InRange(Number(steel, "Density"), 222.2, 222.4)
+        Assert.InRange(Number(Record(model, "PropertySetElement", 9), "E"), 10058399000.0, 10058401000.0)
+    End Sub
+
+    <Fact>
+    Public Sub AnUnchangedArcGridStaysAndAMovedGridIsLogged()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "GRID_LINE,2,", SetField(4, "11"))
+        Dim log As String = Update(model, Nothing, False)
+        Assert.Contains("Curve=Arc(0,32.81,0)(32.81,32.81,0)", Record(model, "Grid", 5))
+        Assert.Contains("Grid B has been updated", log)
+    End Sub
+
+    <Fact>
+    Public Sub AMovedColumnIsCounted()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "NODE,3,", Function(f) "NODE,3,11,0,0,0")
+        EditGsa(model, "NODE,4,", Function(f) "NODE,4,11,0,4.00001341120366,0")
+        Dim log As String = Update(model, Nothing, False)
+        Assert.Contains("Number of Revit columns updated: 1", log)
+    End Sub
+
+    <Fact>
+    Public Sub ANewGridPlaneNamedAsALevelGetsAUniqueName()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "GRID_PLANE,2,", Function(f) String.Join(",", f) & vbLf & "GRID_PLANE,3,Level 1,0,8,All,MULTI,0,0,0.01524,")
+        Dim log As String = Update(model, Nothing, False)
+        Assert.Contains("Name=""Copy of Level 1"" Elevation=26.24", File.ReadAllText(model))
+        Assert.DoesNotContain("Error creating Level", log)
+    End Sub
+
+    <Fact>
+    Public Sub MembersDeletedWithTheirLevelAreImportedAgain()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "GRID_PLANE,2,", Function(f) Nothing)
+        Dim log As String = Update(model, Nothing, False)
+        Assert.Null(Record(model, "Level", 2))
+        Assert.Contains("Imported 1 new framing members", log)
+        Dim beam As String = File.ReadAllLines(Path.ChangeExtension(model, "gwb")).First(Function(l) l.StartsWith("MEMB,3,"))
+        Assert.NotNull(File.ReadAllLines(model).FirstOrDefault(Function(l) l.StartsWith("FamilyInstance") AndAlso l.Contains("UniqueId=" & beam.Split(","c).Last() & " ")))
     End Sub
 End Class
