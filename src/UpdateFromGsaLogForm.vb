@@ -2328,12 +2328,9 @@ Public Class UpdateFromGsaLogForm
             Else
                 stType = StructuralType.Brace
             End If
-        End If
-
-        ' These checks run for every element that is not vertical, horizontal ones included.
-        ' Their result overrides the beam or brace choice made above. The option strings are
-        ' tested with Contains, so any text containing "Columns" or "Beams" matches.
-        If m_dataBuffer.m_strI.Contains("Columns") Then
+            ' The inclined choice applies to elements neither vertical nor horizontal. The option
+            ' strings are tested with Contains, so any text containing "Columns" or "Beams" matches.
+        ElseIf m_dataBuffer.m_strI.Contains("Columns") Then
             Return StructuralType.Column
         ElseIf m_dataBuffer.m_strI.Contains("Beams") Then
             Return StructuralType.Beam

@@ -199,4 +199,11 @@ Public Class UpdateJobTests
         Dim beam As String = File.ReadAllLines(Path.ChangeExtension(model, "gwb")).First(Function(l) l.StartsWith("MEMB,3,"))
         Assert.NotNull(File.ReadAllLines(model).FirstOrDefault(Function(l) l.StartsWith("FamilyInstance") AndAlso l.Contains("UniqueId=" & beam.Split(","c).Last() & " ")))
     End Sub
+    <Fact>
+    Public Sub ANewHorizontalMemberFollowsTheHorizontalChoice()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MEMB,4,", Function(f) String.Join(",", f) & vbLf & "MEMB,5,,2,BEAM,STEEL,2 6,0,0,FFFFFF,FFFFFF,0 0 0,0 0 0,0,")
+        Update(model, Sub(f) HostScript.Find(Of ComboBox)(f, "cbHoz").SelectedIndex = 1, False)
+        Assert.Contains("Structural=Brace", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
+    End Sub
 End Class
