@@ -323,7 +323,7 @@ Public Class SectionMappingForm
          ' Revit symbol.
          If Not (SectionUsage.Area = secData.Usage OrElse SectionUsage.Other = secData.Usage) Then
             secData.SymbolName = CStr(sectionGrid(3, iNewSec).Value)
-            Dim SymList As SortedList(Of String, String) = Nothing
+            Dim SymList As New SortedList(Of String, String)
             If SectionUsage.Column = secData.Usage Then
                SymList = m_listLoadedColumnSymbols
             ElseIf SectionUsage.Framing = secData.Usage Then

@@ -206,4 +206,14 @@ Public Class UpdateJobTests
         Update(model, Sub(f) HostScript.Find(Of ComboBox)(f, "cbHoz").SelectedIndex = 1, False)
         Assert.Contains("Structural=Brace", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
     End Sub
+    <Fact>
+    Public Sub ANewSectionOfAColumnAndABeamFinishesTheMapping()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "PROP_SEC,3,", Function(f) String.Join(",", f) & vbLf & "PROP_SEC,4,UB356,2,CAT UB UB356x171x45,BEAM,,ROLLED,0,0,")
+        EditGsa(model, "MEMB,2,", SetField(3, "4"))
+        EditGsa(model, "MEMB,3,", SetField(3, "4"))
+        Dim log As String = Update(model)
+        Assert.Contains("Symbol=16 ", Record(model, "FamilyInstance", 21))
+        Assert.Contains("Completed", log)
+    End Sub
 End Class

@@ -534,6 +534,7 @@ Namespace Autodesk.Revit.DB
             End Get
             Set(ByVal value As FamilySymbol)
                 Document.CheckModifiable()
+                If value.CategoryKey <> m_symbol.CategoryKey Then Throw New ArgumentException("The type is not of the instance's category.")
                 m_symbol = value
             End Set
         End Property
