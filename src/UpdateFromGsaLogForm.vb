@@ -1972,8 +1972,10 @@ Public Class UpdateFromGsaLogForm
         If (sEntity.Equals("MEMBER")) Then
             ' As in the Delete methods, m_sEnt is switched to "EL" so ImportGsaEntity reads
             ' each element with Elem1d. Each element is imported in its own Try, so one
-            ' failure does not stop the group, and m_sEnt is restored after the loop.
+            ' failure does not stop the group, and m_sEnt is restored after the loop. The element
+            ' table is also the one StructureType reads.
             m_sEnt = "EL"
+            m_gsaObj.SelType = GsaComUtil.EntType.eType_ELEMENT
         End If
         'import each element in the group
         For iElem_2 As Integer = 0 To iNumElemInGrp - 1
@@ -1998,6 +2000,7 @@ Public Class UpdateFromGsaLogForm
         Next
         'restore the previous value
         m_sEnt = sEntity
+        If (sEntity.Equals("MEMBER")) Then m_gsaObj.SelType = GsaComUtil.EntType.eType_MEMBER
     End Sub
 
     ''' <summary>
@@ -2255,7 +2258,7 @@ Public Class UpdateFromGsaLogForm
 
             'Set Explicit Member id for the element
             If IsExplict Then
-                RevitUtil.SetExplicit(oFamInst, iElem)
+                RevitUtil.SetExplicit(oFamInst, iActualMemberIndex)
             End If
 
         Catch ex As Exception

@@ -219,4 +219,15 @@ Public Class UpdateJobTests
         Assert.Contains("Symbol=16 ", Record(model, "FamilyInstance", 21))
         Assert.Contains("Completed", log)
     End Sub
+    <Fact>
+    Public Sub ExplicitMembersAreFoundAgainOnTheNextUpdate()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MEMB,4,", Function(f) String.Join(",", f) & vbLf & "MEMB,5,,2,EXPLICIT,STEEL,1 2" & vbLf & "EL,1,2,6 5" & vbLf & "EL,2,2,5 4")
+        Update(model, Nothing, False)
+        Dim count As Integer = File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance"))
+        Assert.Equal(6, count)
+        Assert.Contains("Structural=Beam", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
+        Update(model, Nothing, False)
+        Assert.Equal(count, File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance")))
+    End Sub
 End Class
