@@ -1,6 +1,9 @@
 Imports System.Threading
 Imports Autodesk.Revit.UI
 
+' The commands share the forms of one message loop (Application.OpenForms), so test classes may not run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a command the way the host start does and answers its dialogs as a user would: each step
 ''' waits for the active window, acts on it and returns True once it is done.

@@ -2,9 +2,6 @@ Imports System.Data.SQLite
 Imports System.Globalization
 Imports Autodesk.Revit.UI
 
-' The commands share the forms of one message loop (Application.OpenForms), so test classes may not run at once.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>The update job: a model exported to GSA, the GSA file edited by hand, then UpdateFromGsa.</summary>
 Public Class UpdateJobTests
 
