@@ -3063,8 +3063,7 @@ Public Class RevitUtil
                       dtable.Rows.Add(droww)
                     Else
                       Dim pdr1 As DataRow
-                      ' Rows.Find searches with the row's first cell.
-                      pdr1 = dtable.Rows.Find(row.Item(0))
+                      pdr1 = dtable.Rows.Find(Sec_Desc)
                       If Not (pdr1 Is Nothing) Then
                         pdr1.Item(1) = droww(1)
                         pdr1.Item(2) = droww(2)
@@ -3108,9 +3107,7 @@ Public Class RevitUtil
   Public Shared Function PasteClipboard(ByRef grdFraming As DataGridView, ByRef dtable As DataTable) As Boolean
     Try
       Dim str As String = Clipboard.GetText
-      ' Lines are split on line feed only, so the carriage return of CRLF text stays at the end
-      ' of the last field.
-      Dim rows As String() = str.Split(New Char() {vbLf(0)})
+      Dim rows As String() = str.Split(New Char() {vbCr(0), vbLf(0)})
       Dim parts As String()
       Dim bFirstRowValue As Boolean
 
@@ -3234,15 +3231,14 @@ Public Class RevitUtil
     Clipboard.SetDataObject(d)
   End Sub
   ''' <summary>
-  ''' Assumes the grid row index equals the table row index, so the grid must not be sorted or
-  ''' filtered. Errors, such as having no current cell, are ignored.
+  ''' Deletes the table row shown in the current grid row. Errors, such as having no current
+  ''' cell, are ignored.
   ''' </summary>
   Public Shared Sub DeleteRecord(ByRef dgData As DataGridView, ByRef dtable As DataTable)
     Try
       Dim iSelectedRow As Integer = dgData.CurrentCell.RowIndex
 
-      dgData.Rows.RemoveAt(iSelectedRow)
-      dtable.Rows(iSelectedRow).Delete()
+      CType(dgData.Rows(iSelectedRow).DataBoundItem, DataRowView).Delete()
     Catch ex As Exception
 
     End Try
