@@ -100,13 +100,13 @@ Namespace mappingsDataSetTableAdapters
 
         ''' <summary>
         ''' Writes the table's added, changed and deleted rows to the database; returns the number
-        ''' of rows written. An added row without a description (a grid's new row not yet filled
-        ''' in) is left for a later Update.
+        ''' of rows written. A row with an empty value (a grid's new row not yet filled in, or a
+        ''' row left partly empty) is not written: it is left for a later Update.
         ''' </summary>
         Public Function Update(ByVal table As DataTable) As Integer
             Dim rows As New List(Of DataRow)
             For Each row As DataRow In table.Rows
-                If row.RowState = DataRowState.Added AndAlso String.IsNullOrEmpty(TryCast(row(0), String)) Then
+                If row.RowState <> DataRowState.Deleted AndAlso Enumerable.Range(0, 3).Any(Function(i) String.IsNullOrEmpty(TryCast(row(i), String))) Then
                     Continue For
                 End If
                 If row.RowState <> DataRowState.Unchanged Then
