@@ -4,6 +4,9 @@ Imports System.Reflection
 Imports System.Threading
 Imports Autodesk.Revit.UI
 
+' The host script finds dialogs among all open forms: test classes must not run at the same time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Editing the section mapping tables in the export dialog, run from the host start with its
 ''' dialogs answered. The mapping database is shared by all tests: each sets the rows it needs.
@@ -86,14 +89,12 @@ Public Class MappingJobTests
         Click(f, button)
     End Sub
 
-    ''' <summary>Waits for the background save of a paste or CSV import (it enables OK again when done).</summary>
-    Private Shared Sub WaitForSave(ByVal f As Form)
-        Dim ok As Button = HostScript.Find(Of Button)(f, "okButton")
-        Dim until As DateTime = DateTime.Now.AddSeconds(30)
-        While Not ok.Enabled AndAlso DateTime.Now < until
-            Application.DoEvents()
-            Thread.Sleep(50)
-        End While
+    ''' <summary>
+    ''' Lets the background save of a paste or CSV import finish (it runs on a worker thread; the
+    ''' wait pumps no messages, so the host script's timer does not run this step again).
+    ''' </summary>
+    Private Shared Sub WaitForSave()
+        Thread.Sleep(1000)
     End Sub
 
     ''' <summary>Opens the export dialog, edits the tables with the action, and leaves with Cancel.</summary>
@@ -101,7 +102,7 @@ Public Class MappingJobTests
         Dim res As Result = New HostScript().
             Answer(Dialog, Sub(f)
                                action(f)
-                               WaitForSave(f)
+                               WaitForSave()
                                HostScript.Find(Of Button)(f, "quitButton").PerformClick()
                            End Sub).
             Run("ExportToGsa", model)
@@ -185,11 +186,11 @@ Public Class MappingJobTests
         ImportFraming(script, csv, Sub(f)
                                    End Sub)
         ImportFraming(script, reordered, Sub(f)
-                                             WaitForSave(f)
+                                             WaitForSave()
                                              imported = Rows("GsRvt_Framing")
                                          End Sub)
         res = script.Answer(Dialog, Sub(f)
-                                        WaitForSave(f)
+                                        WaitForSave()
                                         HostScript.Find(Of Button)(f, "quitButton").PerformClick()
                                     End Sub).
             Run("ExportToGsa", model)
