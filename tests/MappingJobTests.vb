@@ -4,9 +4,6 @@ Imports System.Reflection
 Imports System.Threading
 Imports Autodesk.Revit.UI
 
-' The host script finds dialogs among all open forms: test classes must not run at the same time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' Editing the section mapping tables in the export dialog, run from the host start with its
 ''' dialogs answered. The mapping database is shared by all tests: each sets the rows it needs.
