@@ -1,7 +1,6 @@
 Imports System.Data
 Imports System.Data.SQLite
 Imports System.Reflection
-Imports System.Threading
 Imports Autodesk.Revit.UI
 
 ''' <summary>
@@ -86,12 +85,9 @@ Public Class MappingJobTests
         Click(f, button)
     End Sub
 
-    ''' <summary>
-    ''' Lets the background save of a paste or CSV import finish (it runs on a worker thread; the
-    ''' wait pumps no messages, so the host script's timer does not run this step again).
-    ''' </summary>
-    Private Shared Sub WaitForSave()
-        Thread.Sleep(1000)
+    ''' <summary>Lets the background save of a paste or CSV import finish: the dialog enables OK again then.</summary>
+    Private Shared Sub WaitForSave(ByVal f As Form)
+        HostScript.WaitUntilEnabled(f, "okButton")
     End Sub
 
     ''' <summary>Opens the export dialog, edits the tables with the action, and leaves with Cancel.</summary>
@@ -99,7 +95,7 @@ Public Class MappingJobTests
         Dim res As Result = New HostScript().
             Answer(Dialog, Sub(f)
                                action(f)
-                               WaitForSave()
+                               WaitForSave(f)
                                HostScript.Find(Of Button)(f, "quitButton").PerformClick()
                            End Sub).
             Run("ExportToGsa", model)
@@ -183,11 +179,11 @@ Public Class MappingJobTests
         ImportFraming(script, csv, Sub(f)
                                    End Sub)
         ImportFraming(script, reordered, Sub(f)
-                                             WaitForSave()
+                                             WaitForSave(f)
                                              imported = Rows("GsRvt_Framing")
                                          End Sub)
         res = script.Answer(Dialog, Sub(f)
-                                        WaitForSave()
+                                        WaitForSave(f)
                                         HostScript.Find(Of Button)(f, "quitButton").PerformClick()
                                     End Sub).
             Run("ExportToGsa", model)
