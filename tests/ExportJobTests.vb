@@ -12,16 +12,20 @@ Public Class ExportJobTests
         Return target
     End Function
 
-    ''' <summary>Runs the export with the options set by the action, and returns the GSA file's lines.</summary>
-    Public Shared Function Export(ByVal model As String, Optional ByVal options As Action(Of Form) = Nothing) As String()
-        Dim res As Result = New HostScript().
+    ''' <summary>
+    ''' Runs the export with the options set by the action, answering ExportMappingForm with mapping
+    ''' when it is given, and returns the GSA file's lines.
+    ''' </summary>
+    Public Shared Function Export(ByVal model As String, Optional ByVal options As Action(Of Form) = Nothing,
+                                  Optional ByVal mapping As Action(Of Form) = Nothing) As String()
+        Dim script As HostScript = New HostScript().
             Answer("Export to Pellenex GSA", Sub(f)
                                                  HostScript.Find(Of CheckBox)(f, "openGsaSessionCheckBox").Checked = False
                                                  If options IsNot Nothing Then options(f)
                                                  HostScript.Find(Of Button)(f, "okButton").PerformClick()
-                                             End Sub).
-            CloseLog("Export to Pellenex GSA - Log").
-            Run("ExportToGsa", model)
+                                             End Sub)
+        If mapping IsNot Nothing Then script.Answer("ExportMappingForm", mapping)
+        Dim res As Result = script.CloseLog("Export to Pellenex GSA - Log").Run("ExportToGsa", model)
         Assert.Equal(Result.Succeeded, res)
         Return File.ReadAllLines(Path.ChangeExtension(model, "gwb"))
     End Function
@@ -29,21 +33,14 @@ Public Class ExportJobTests
     ''' <summary>Exports mapping sections by the description shared parameter; the action answers ExportMappingForm.</summary>
     Private Shared Function ExportByDesc(ByVal model As String, ByVal sync As Boolean, ByVal mapping As Action(Of DataGridView),
                                          Optional ByVal button As String = "btnOK") As String()
-        Dim res As Result = New HostScript().
-            Answer("Export to Pellenex GSA", Sub(f)
-                                                 HostScript.Find(Of CheckBox)(f, "openGsaSessionCheckBox").Checked = False
-                                                 HostScript.Find(Of CheckBox)(f, "syncGsaCheckBox").Checked = sync
-                                                 HostScript.Find(Of RadioButton)(f, "rbDescParameter").Checked = True
-                                                 HostScript.Find(Of Button)(f, "okButton").PerformClick()
-                                             End Sub).
-            Answer("ExportMappingForm", Sub(f)
-                                            mapping(HostScript.Find(Of DataGridView)(f, "grdExportMapping"))
-                                            HostScript.Find(Of Button)(f, button).PerformClick()
-                                        End Sub).
-            CloseLog("Export to Pellenex GSA - Log").
-            Run("ExportToGsa", model)
-        Assert.Equal(Result.Succeeded, res)
-        Return File.ReadAllLines(Path.ChangeExtension(model, "gwb"))
+        Return Export(model, Sub(f)
+                                 HostScript.Find(Of CheckBox)(f, "syncGsaCheckBox").Checked = sync
+                                 HostScript.Find(Of RadioButton)(f, "rbDescParameter").Checked = True
+                             End Sub,
+                      Sub(f)
+                          mapping(HostScript.Find(Of DataGridView)(f, "grdExportMapping"))
+                          HostScript.Find(Of Button)(f, button).PerformClick()
+                      End Sub)
     End Function
 
     Private Shared Function Count(ByVal lines As String(), ByVal record As String) As Integer
