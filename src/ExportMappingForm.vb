@@ -174,9 +174,9 @@ Public Class ExportMappingForm
 
     Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         ' The help file is expected in this assembly's folder, and the path is cut at the last
-        ' backslash.
+        ' separator (\ or /).
         Dim strhelpFilePath As String = Me.GetType.Assembly.Location
-        strhelpFilePath = strhelpFilePath.Substring(0, strhelpFilePath.LastIndexOf("\"))
+        strhelpFilePath = strhelpFilePath.Substring(0, strhelpFilePath.LastIndexOfAny("\/".ToCharArray()))
         strhelpFilePath = strhelpFilePath & "\gsa.chm"
         System.Windows.Forms.Help.ShowHelp(Me, strhelpFilePath, "gsa.chm::/gsrevit_exporttogsa.html")
     End Sub

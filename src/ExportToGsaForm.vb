@@ -275,7 +275,7 @@ NorVarible:       i = i + 1
         ' The help file is looked for next to the add-in assembly. For example, a location of
         ' "D:\Addin\GsRevit.dll" gives "D:\Addin\gsa.chm".
         Dim helpfile As String = Me.GetType().Assembly.Location
-        helpfile = helpfile.Substring(0, (helpfile.LastIndexOf("\")))
+        helpfile = helpfile.Substring(0, (helpfile.LastIndexOfAny("\/".ToCharArray())))
         helpfile = helpfile + "\gsa.chm"
 
         Help.ShowHelp(Me, helpfile, "gsa.chm::/gsrevit_exporttogsa.html")

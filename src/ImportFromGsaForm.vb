@@ -555,7 +555,7 @@ Public Class ImportFromGsaForm
     Private Sub Button_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WizardControl1.HelpButtonClick
         Dim chm As String = Me.GetType().Assembly.Location
         ' For example, "C:\Addins\Tool.dll" gives "C:\Addins\gsa.chm".
-        chm = chm.Substring(0, chm.LastIndexOf("\"))
+        chm = chm.Substring(0, chm.LastIndexOfAny("\/".ToCharArray()))
         chm += "\gsa.chm"
 
         Help.ShowHelp(Me, chm, "gsa.chm::/gsrevit_importfromgsa.html")

@@ -116,7 +116,7 @@ Public Class UpdateFromGsaForm
   Private Sub Button_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_help.Click
     Dim path As String = Me.GetType().Assembly.Location
     ' The help file is expected in the same folder as this add-in assembly.
-    path = path.Substring(0, path.LastIndexOf("\"))
+    path = path.Substring(0, path.LastIndexOfAny("\/".ToCharArray()))
     path += "\gsa.chm"
     Help.ShowHelp(Me, path, "gsa.chm::/gsrevit_updatefromgsa.html")
   End Sub
