@@ -131,6 +131,9 @@ Public Class LogForm
         logRichTextBox.SelectionStart = logRichTextBox.Rtf.Length
         ' The closing brace balances the "{\rtf1" group opened by the header.
         logRichTextBox.SelectedRtf = sHead & sRtfIn & "}"
+        ' Mono keeps the last paragraph mark of an insert as a line feed inside the line, which is
+        ' neither shown nor saved as a break: once the log ends with one, the box is read back in.
+        If logRichTextBox.Text.EndsWith(vbLf) Then logRichTextBox.Rtf = logRichTextBox.Rtf
         logRichTextBox.Refresh()
         logRichTextBox.ScrollToCaret()
         logRichTextBox.Invalidate()

@@ -98,6 +98,8 @@ Public Class ExportJobTests
         Next
         Assert.Equal("3", Rec(again, "MEMB", "016")(3))
         log = File.ReadAllText(Path.ChangeExtension(model, "rtf"))
+        ' The first run's report, read back into the log, keeps its line breaks.
+        Assert.Matches("Number of new Elements = 4\s*\\par", log)
         log = log.Substring(log.IndexOf("Sync with"))
         Assert.Contains("List of modified Grid Planes: None", log)
         Assert.Contains("List of modified Grid Lines: None", log)
