@@ -143,7 +143,7 @@ Public Class LogForm
     Private Sub Button_Help_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim sHelpFile As String = Me.GetType().Assembly.Location
-        sHelpFile = sHelpFile.Substring(0, sHelpFile.LastIndexOf("\"))
+        sHelpFile = sHelpFile.Substring(0, sHelpFile.LastIndexOfAny("\/".ToCharArray()))
         sHelpFile &= "\gsa.chm"
         System.Windows.Forms.Help.ShowHelp(Me, sHelpFile, "gsa.chm::/gsrevit_recommendedpractice.html")
 
