@@ -9,7 +9,8 @@ Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.UI
 
 ''' <summary>
-''' Runs one command of the add-in on a model file: GsRevitHost COMMAND MODEL.rvt [LIBRARY_FOLDER ...].
+''' Runs one command of the add-in on a model file: GsRevitHost COMMAND MODEL.rvt [LIBRARY_FOLDER ...]
+''' [--select=ID,...], the selection naming elements by Id or UniqueId.
 ''' </summary>
 Public Module Program
 
@@ -19,11 +20,13 @@ Public Module Program
     <STAThread>
     Public Function Main(ByVal args As String()) As Integer
         If args.Length < 2 Then
-            Console.Error.WriteLine("usage: GsRevitHost ExportToGsa|ImportFromGsa|UpdateFromGsa MODEL.rvt [LIBRARY_FOLDER ...]")
+            Console.Error.WriteLine("usage: GsRevitHost ExportToGsa|ImportFromGsa|UpdateFromGsa MODEL.rvt [LIBRARY_FOLDER ...] [--select=ID,...]")
             Return 2
         End If
         Dim message As String = ""
-        Dim res As Result = RunCommand(args(0), args(1), args.Skip(2).ToList(), Nothing, message)
+        Dim selected As String = args.Skip(2).LastOrDefault(Function(a) a.StartsWith("--select="))
+        Dim selection As String() = If(selected Is Nothing, Nothing, selected.Substring(9).Split(","c))
+        Dim res As Result = RunCommand(args(0), args(1), args.Skip(2).Where(Function(a) Not a.StartsWith("--select=")).ToList(), selection, message)
         Console.WriteLine("Result: " & res.ToString() & If(message = "", "", " - " & message))
         Return If(res = Result.Succeeded, 0, 1)
     End Function
@@ -31,7 +34,7 @@ Public Module Program
     ''' <summary>
     ''' Finds the command in the manifest beside the add-in, runs it on the model file inside a
     ''' transaction when its Transaction attribute asks for one, and saves the model when changes
-    ''' were committed. The selection, when given, holds the unique ids of selected elements.
+    ''' were committed. The selection, when given, holds the Ids or UniqueIds of selected elements.
     ''' </summary>
     Public Function RunCommand(ByVal command As String, ByVal modelPath As String, ByVal libraries As IList(Of String),
                                ByVal selection As IEnumerable(Of String), ByRef message As String) As Result
@@ -46,7 +49,7 @@ Public Module Program
         Dim doc As Document = Document.OpenModel(Path.GetFullPath(modelPath))
         Dim uiApp As New UIApplication(New Application(libraries.Select(Function(l) Path.GetFullPath(l)).ToList()), doc)
         If selection IsNot Nothing Then
-            uiApp.ActiveUIDocument.Selection.SetElementIds(selection.Select(Function(u) doc.GetElement(u).Id).ToList())
+            uiApp.ActiveUIDocument.Selection.SetElementIds(selection.Select(Function(u) If(doc.GetElement(u), doc.GetElement(New ElementId(CInt(u)))).Id).ToList())
         End If
         Dim attr As TransactionAttribute = CType(cmdType.GetCustomAttributes(GetType(TransactionAttribute), True).FirstOrDefault(), TransactionAttribute)
         Dim automatic As Boolean = attr IsNot Nothing AndAlso attr.Mode = TransactionMode.Automatic

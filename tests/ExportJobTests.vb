@@ -14,10 +14,10 @@ Public Class ExportJobTests
 
     ''' <summary>
     ''' Runs the export with the options set by the action, answering ExportMappingForm with mapping
-    ''' when it is given, and returns the GSA file's lines.
+    ''' when it is given, with the elements of selection selected, and returns the GSA file's lines.
     ''' </summary>
     Public Shared Function Export(ByVal model As String, Optional ByVal options As Action(Of Form) = Nothing,
-                                  Optional ByVal mapping As Action(Of Form) = Nothing) As String()
+                                  Optional ByVal mapping As Action(Of Form) = Nothing, Optional ByVal selection As String() = Nothing) As String()
         Dim script As HostScript = New HostScript().
             Answer("Export to Pellenex GSA", Sub(f)
                                                  HostScript.Find(Of CheckBox)(f, "openGsaSessionCheckBox").Checked = False
@@ -25,7 +25,7 @@ Public Class ExportJobTests
                                                  HostScript.Find(Of Button)(f, "okButton").PerformClick()
                                              End Sub)
         If mapping IsNot Nothing Then script.Answer("ExportMappingForm", mapping)
-        Dim res As Result = script.CloseLog("Export to Pellenex GSA - Log").Run("ExportToGsa", model)
+        Dim res As Result = script.CloseLog("Export to Pellenex GSA - Log").Run("ExportToGsa", model, Nothing, selection)
         Assert.Equal(Result.Succeeded, res)
         Return File.ReadAllLines(Path.ChangeExtension(model, "gwb"))
     End Function
@@ -104,6 +104,15 @@ Public Class ExportJobTests
         Assert.Contains("List of modified Grid Planes: None", log)
         Assert.Contains("List of modified Grid Lines: None", log)
         Assert.Matches("List of modified members/elements:(\s|\\par)*3 (\s|\\par)*List of members", log)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionOnlyExportsTheSelectedMembersAndTheirNodes()
+        Dim model As String = CopyModel()
+        Dim gwb As String() = Export(model, Sub(f) HostScript.Find(Of RadioButton)(f, "selectedEntitiesRadioButton").Checked = True, Nothing, {"22", "00000000-0000-0000-0000-000000000017"})
+        Assert.Equal({"016", "017"}, gwb.Where(Function(l) l.StartsWith("MEMB,")).Select(Function(l) l.Substring(l.Length - 3)))
+        Assert.Equal(3, Count(gwb, "NODE"))
+        Assert.Equal(0, Count(gwb, "AREA"))
     End Sub
 
     <Fact>
