@@ -42,6 +42,21 @@ Public Class mappingsDataSet
         table.Columns.Add("Revit_Family_Type", GetType(String))
         table.Columns.Add("Revit_Family", GetType(String))
         table.PrimaryKey = New DataColumn() {desc}
+        ' Under Mono a grid whose list turns from empty to filled first moves onto its new-row line
+        ' and then shows no rows. So the first row (deleted rows aside) goes in with the table's list
+        ' events held back, and before the held-back reset is let out, renaming a column makes bound
+        ' lists (a BindingSource and its grid) reread the rows without moving their position.
+        AddHandler table.RowChanging, Sub(sender, e)
+                                          If e.Action = DataRowAction.Add AndAlso table.Select().Length = 0 AndAlso Not e.Row.IsNull(0) Then table.BeginLoadData()
+                                      End Sub
+        AddHandler table.RowChanged, Sub(sender, e)
+                                         If e.Action = DataRowAction.Add AndAlso table.Select().Length = 1 AndAlso Not e.Row.IsNull(0) Then
+                                             Dim key As String = desc.ColumnName
+                                             desc.ColumnName = key & "_"
+                                             desc.ColumnName = key
+                                             table.EndLoadData()
+                                         End If
+                                     End Sub
         Return table
     End Function
 
@@ -100,22 +115,9 @@ Namespace mappingsDataSetTableAdapters
             If m_clearBeforeFill Then
                 table.Clear()
             End If
-            ' The rows go in with the table's list events held back. Before the held-back reset is
-            ' let out, renaming a column makes bound lists (a BindingSource and its grid) reread the
-            ' rows without moving their position: under Mono a grid whose list turns from empty to
-            ' filled by a plain reset first moves onto its new-row line and then shows no rows.
-            table.BeginLoadData()
-            Try
-                For Each row As DataRow In read.Rows
-                    table.LoadDataRow(row.ItemArray, True)
-                Next
-                Dim first As DataColumn = table.Columns(0)
-                Dim name As String = first.ColumnName
-                first.ColumnName = name & "_"
-                first.ColumnName = name
-            Finally
-                table.EndLoadData()
-            End Try
+            For Each row As DataRow In read.Rows
+                table.LoadDataRow(row.ItemArray, True)
+            Next
             Return read.Rows.Count
         End Function
 

@@ -112,6 +112,8 @@ Public Class ImportJobTests
                 Dim button As Button = FindButton(f, "Add suggested match to the mappings table")
                 Assert.Same(button, button.Parent.GetChildAtPoint(New Drawing.Point(button.Left + button.Width \ 2, button.Top + button.Height \ 2)))
                 button.PerformClick()
+                ' The rows added to the emptied table show in its grid.
+                Assert.Equal(2, HostScript.Find(Of DataGridView)(f, "grdFraming").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
                 Dim row As DataRow = Table(f, "grdFraming").Rows.Find("STD%CHS(mm)%168%8")
                 row(1) = "CHS168x8"
                 row(2) = "CHS"
