@@ -14,6 +14,9 @@ Imports Autodesk.Revit.UI
 ''' </summary>
 Public Module Program
 
+    ''' <summary>The argument that names the selection: --select=ID,...</summary>
+    Private Const SelectOption As String = "--select="
+
     ''' <summary>
     ''' Starts the command named on the command line and prints its result and message.
     ''' </summary>
@@ -24,9 +27,9 @@ Public Module Program
             Return 2
         End If
         Dim message As String = ""
-        Dim selected As String = args.Skip(2).LastOrDefault(Function(a) a.StartsWith("--select="))
-        Dim selection As String() = If(selected Is Nothing, Nothing, selected.Substring(9).Split(","c))
-        Dim res As Result = RunCommand(args(0), args(1), args.Skip(2).Where(Function(a) Not a.StartsWith("--select=")).ToList(), selection, message)
+        Dim selected As String = args.Skip(2).LastOrDefault(Function(a) a.StartsWith(SelectOption))
+        Dim selection As String() = If(selected Is Nothing, Nothing, selected.Substring(SelectOption.Length).Split(","c))
+        Dim res As Result = RunCommand(args(0), args(1), args.Skip(2).Where(Function(a) Not a.StartsWith(SelectOption)).ToList(), selection, message)
         Console.WriteLine("Result: " & res.ToString() & If(message = "", "", " - " & message))
         Return If(res = Result.Succeeded, 0, 1)
     End Function

@@ -46,16 +46,19 @@ Public Class mappingsDataSet
         ' and then shows no rows. So the first row (deleted rows aside) goes in with the table's list
         ' events held back, and before the held-back reset is let out, renaming a column makes bound
         ' lists (a BindingSource and its grid) reread the rows without moving their position.
+        Dim firstRow As Boolean = False
         AddHandler table.RowChanging, Sub(sender, e)
-                                          If e.Action = DataRowAction.Add AndAlso table.Select().Length = 0 AndAlso Not e.Row.IsNull(0) Then table.BeginLoadData()
+                                          firstRow = e.Action = DataRowAction.Add AndAlso Not e.Row.IsNull(0) AndAlso
+                                                     table.Rows.Cast(Of DataRow)().All(Function(r) r.RowState = DataRowState.Deleted)
+                                          If firstRow Then table.BeginLoadData()
                                       End Sub
         AddHandler table.RowChanged, Sub(sender, e)
-                                         If e.Action = DataRowAction.Add AndAlso table.Select().Length = 1 AndAlso Not e.Row.IsNull(0) Then
-                                             Dim key As String = desc.ColumnName
-                                             desc.ColumnName = key & "_"
-                                             desc.ColumnName = key
-                                             table.EndLoadData()
-                                         End If
+                                         If Not firstRow Then Return
+                                         firstRow = False
+                                         Dim key As String = desc.ColumnName
+                                         desc.ColumnName = key & "_"
+                                         desc.ColumnName = key
+                                         table.EndLoadData()
                                      End Sub
         Return table
     End Function
