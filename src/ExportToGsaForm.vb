@@ -110,6 +110,8 @@ Public Class ExportToGsaForm
         ' user typed.
         grdColumn.EndEdit()
         grdFraming.EndEdit()
+        BindingContext(grdColumn.DataSource).EndCurrentEdit()
+        BindingContext(grdFraming.DataSource).EndCurrentEdit()
         ' Remove  last grid view row if it is ampty 
 
         'check framing grid
@@ -445,6 +447,13 @@ NorVarible:       i = i + 1
         Else
             btnDown.Enabled = False
         End If
+    End Sub
+
+    ' Under Mono the grid's EndEdit leaves a typed row pending in the list it is bound to, where a
+    ' later click cancels it: the row is ended there when the user leaves it.
+    Private Sub grdMapping_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdColumn.RowLeave, grdFraming.RowLeave
+        Dim grid As DataGridView = CType(sender, DataGridView)
+        If grid.DataSource IsNot Nothing Then BindingContext(grid.DataSource).EndCurrentEdit()
     End Sub
 
     Private Sub grdFraming_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdFraming.KeyDown

@@ -636,6 +636,8 @@ Public Class ImportFromGsaForm
         ' Deleting empty rows from both table. First end edit so current user input is captured.
         Me.grdColumn.EndEdit()
         Me.grdFraming.EndEdit()
+        BindingContext(grdColumn.DataSource).EndCurrentEdit()
+        BindingContext(grdFraming.DataSource).EndCurrentEdit()
 
         Dim iCount As Integer = 0
         Dim iRowCount As Integer = grdFraming.RowCount
@@ -875,6 +877,7 @@ Public Class ImportFromGsaForm
     ' This will Show warning about empty column as soon as user leave the row
     Private Sub grdColumn_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdColumn.RowLeave
         grdColumn.EndEdit()
+        If grdColumn.DataSource IsNot Nothing Then BindingContext(grdColumn.DataSource).EndCurrentEdit()
         lblrowwarnings.Visible = False
         If CheckEMptyColumn(e.RowIndex, True).Equals(True) Then
             lblrowwarnings.Visible = True
@@ -883,6 +886,7 @@ Public Class ImportFromGsaForm
     ' This will Show warning about empty column as soon as user leave the row
     Private Sub grdFraming_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdFraming.RowLeave
         grdFraming.EndEdit()
+        If grdFraming.DataSource IsNot Nothing Then BindingContext(grdFraming.DataSource).EndCurrentEdit()
         lblrowwarnings.Visible = False
         If CheckEMptyColumn(e.RowIndex, False).Equals(True) Then
             lblrowwarnings.Visible = True

@@ -146,6 +146,8 @@ Public Class SectionMappingForm
       ' EndEdit commits any cell still being edited, so the checks below see its value.
       grdColumn.EndEdit()
       grdFraming.EndEdit()
+      BindingContext(grdColumn.DataSource).EndCurrentEdit()
+      BindingContext(grdFraming.DataSource).EndCurrentEdit()
       Dim i As Integer = 0
       Dim count As Integer = Me.grdFraming.RowCount
 
@@ -368,6 +370,7 @@ Public Class SectionMappingForm
    Private Sub grdColumn_RowLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdColumn.RowLeave
       'show warning for empty column 
       grdColumn.EndEdit()
+      If grdColumn.DataSource IsNot Nothing Then BindingContext(grdColumn.DataSource).EndCurrentEdit()
       lblrowwarnings.Visible = False
       Dim rowIndex As Integer = e.RowIndex
       Dim bColumnTable As Boolean = True
@@ -378,6 +381,7 @@ Public Class SectionMappingForm
    Private Sub grdFraming_RowLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdFraming.RowLeave
       'show warning for empty column 
       grdFraming.EndEdit()
+      If grdFraming.DataSource IsNot Nothing Then BindingContext(grdFraming.DataSource).EndCurrentEdit()
       lblrowwarnings.Visible = False
       Dim rowIndex As Integer = e.RowIndex
       Dim bColumnTable As Boolean = False

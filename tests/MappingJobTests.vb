@@ -191,18 +191,35 @@ Public Class MappingJobTests
         Assert.Equal("A|tz|fz;B, 1|tb|fb;C|tc|fc;D|td|fd", Rows("GsRvt_Framing"))
     End Sub
 
+    ''' <summary>Types the values into the grid's new row, a cell after another, and ends the row with Return.</summary>
+    Private Shared Sub TypeRow(ByVal f As Form, ByVal grid As String, ParamArray values As String())
+        Dim g As DataGridView = HostScript.Find(Of DataGridView)(f, grid)
+        Dim row As Integer = g.NewRowIndex
+        For i As Integer = 0 To values.Length - 1
+            g.CurrentCell = g.Rows(row).Cells(i)
+            g.BeginEdit(True)
+            g.EditingControl.Text = values(i)
+        Next
+        Key(f, grid, Keys.Return)
+    End Sub
+
     <Fact>
-    Public Sub PartlyEmptyRowIsNotWritten()
+    Public Sub TypedRowIsWrittenAndAPartlyEmptyOneIsNot()
         Seed("GsRvt_Columns", "A|ta|fa")
         Dim model As String = ExportJobTests.CopyModel()
         Edit(model, Sub(f)
+                        ' A row typed, ended with Return and left with a click on another row.
+                        ShowRows(f, "grdColumn")
+                        TypeRow(f, "grdColumn", "Q", "tq", "fq")
+                        Dim g As DataGridView = HostScript.Find(Of DataGridView)(f, "grdColumn")
+                        g.CurrentCell = g.Rows(0).Cells(0)
                         ' The grid commits a typed row to the table as it leaves it (under Mono it raises
                         ' no RowValidating, the row check), and the move writes the table.
                         Table(f, "grdColumn").Rows.Add("P", "tp")
-                        Dim source As BindingSource = CType(HostScript.Find(Of DataGridView)(f, "grdColumn").DataSource, BindingSource)
+                        Dim source As BindingSource = CType(g.DataSource, BindingSource)
                         source.Position = source.Count - 1
                         source.Position = 0
                     End Sub)
-        Assert.Equal("A|ta|fa", Rows("GsRvt_Columns"))
+        Assert.Equal("A|ta|fa;Q|tq|fq", Rows("GsRvt_Columns"))
     End Sub
 End Class
