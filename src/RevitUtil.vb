@@ -1273,10 +1273,6 @@ Public Class RevitUtil
       ' Nothing is written when the requested angle is already within 0.01 rad of the current
       ' one. False is returned then, the same as for a read-only parameter or any exception.
       If (Utils.IsApproxEqual(dBetaP, doriginalBeta, 0.01).Equals(False)) Then
-        ' The stored value becomes the current angle plus the requested one, not the requested
-        ' one alone. Example: a current 0.2 rad and a dBeta of 30 degrees (0.5236 rad) store
-        ' 0.7236 rad.
-        dBetaP = dBetaP + doriginalBeta
         If (oParam.IsReadOnly.Equals(False)) Then
           oParam.[Set](dBetaP)
           Return True

@@ -227,4 +227,12 @@ Public Class UpdateJobTests
         Update(model, Nothing, False)
         Assert.Equal(count, File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance")))
     End Sub
+    <Fact>
+    Public Sub TheOrientationFromGsaReplacesTheBeamsAngle()
+        Dim model As String = ExportedModel()
+        File.WriteAllLines(model, File.ReadAllLines(model).Select(Function(l) If(l.StartsWith("FamilyInstance Id=22 "), l & " P:STRUCTURAL_BEND_DIR_ANGLE=0.2", l)))
+        EditGsa(model, "MEMB,3,", SetField(8, "30"))
+        Update(model, Nothing, False)
+        Assert.Equal(Math.PI / 6, Number(Record(model, "FamilyInstance", 22), "P:STRUCTURAL_BEND_DIR_ANGLE"), 4)
+    End Sub
 End Class
