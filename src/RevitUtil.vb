@@ -579,7 +579,7 @@ Public Class RevitUtil
     Dim dRigidLinkEnd_Y As Double = 0.0
     Dim dRigidLinkEnd_Z As Double = 0.0
 
-    If analyticalModel.CanHaveRigidLinks() Then
+    If (Not (analyticalModel) Is Nothing) AndAlso analyticalModel.CanHaveRigidLinks() Then
       Dim rigidLink0 As Curve = Nothing
       Dim rigidLink1 As Curve = Nothing
 
