@@ -2643,7 +2643,7 @@ Public Class RevitUtil
     Dim bFound As Boolean = False
     Dim strFamilyType As String = ""
     Dim RealSecdes As String = ""
-    For imin As Integer = 1 To iTotalSec
+    For imin As Integer = 0 To iTotalSec
       bDuplicate = False
       strFamilyType = ""
       Dim iValue As Integer = m_newSections.Keys.Item(imin)
@@ -2653,7 +2653,7 @@ Public Class RevitUtil
         If Not String.IsNullOrEmpty(str) Then
           RealSecdes = GetRealDesc(str)
           NewSecMap.Add(RealSecdes)
-          Dim Usage As GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(ELOrMe, CInt(imin), strVer, strInc, bMemberType)
+          Dim Usage As GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(ELOrMe, iValue, strVer, strInc, bMemberType)
           If (Usage.Equals(GsaComUtil.SectionUsage.ASFraming) OrElse Usage.Equals(GsaComUtil.SectionUsage.ASColumn)) Then
             Dim insname As String = m_gsaObj.SectionToRevitFamily(str, Usage, strFamilyType, bDuplicate, bFound)
             If (bDuplicate.Equals(False)) Then
