@@ -575,7 +575,6 @@ NorVarible:       i = i + 1
             quitButton.Enabled = False
             btnCsv_column.Enabled = False
             btnExportCol.Enabled = False
-            bImportFraming = False
 
             grdColumn.Enabled = False
             grdFraming.Enabled = False
@@ -665,7 +664,6 @@ NorVarible:       i = i + 1
             AddHandler bw.RunWorkerCompleted, AddressOf bw_RunWorkerCompleted
             bw.RunWorkerAsync()
 
-            EnableDisableImport(False, True)
         Catch ex As Exception
             EnableDisableImport(False, True)
 
@@ -682,8 +680,7 @@ NorVarible:       i = i + 1
     Private Sub bw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         Cursor.Current = Cursors.Default
         okButton.Enabled = True
-        btnCsv_column.Enabled = True
-        btnCsv_framing.Enabled = True
+        EnableDisableImport(False, bImportFraming)
         ' bImportOk is set by whichever DoWork handler ran last. It starts True and turns False
         ' only if the adapter Update throws.
         If bImportFraming.Equals(True) Then
@@ -715,7 +712,8 @@ NorVarible:       i = i + 1
 
     Public bImportOk As Boolean
     ''' <summary>
-    ''' Runs on a worker thread. Any Update exception is recorded in bImportOk rather than raised.
+    ''' Runs on a worker thread. The table is bound to the grid, so its Update runs on the UI thread
+    ''' while the worker waits. Any Update exception is recorded in bImportOk rather than raised.
     ''' </summary>
     Private Sub bw_DoWorkFraming(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
 
@@ -729,7 +727,7 @@ CType(sender, System.ComponentModel.BackgroundWorker)
 
             Try
 
-                GsRvt_FramingTableAdapter.Update(MappingsDataSet.GsRvt_Framing)
+                Me.Invoke(New MethodInvoker(Sub() GsRvt_FramingTableAdapter.Update(MappingsDataSet.GsRvt_Framing)))
             Catch ex As Exception
 
                 bImportOk = False
@@ -749,7 +747,6 @@ CType(sender, System.ComponentModel.BackgroundWorker)
             bw.RunWorkerAsync()
 
 
-            EnableDisableImport(False, False)
         Catch ex As Exception
             EnableDisableImport(False, False)
 
@@ -767,7 +764,8 @@ CType(sender, System.ComponentModel.BackgroundWorker)
         Else
 
             Try
-                GsRvt_ColumnsTableAdapter.Update(MappingsDataSet.GsRvt_Columns)
+                ' As for the framing table, the bound table is written on the UI thread.
+                Me.Invoke(New MethodInvoker(Sub() GsRvt_ColumnsTableAdapter.Update(MappingsDataSet.GsRvt_Columns)))
 
 
             Catch ex As Exception

@@ -1,6 +1,7 @@
 Imports System.Data
 Imports System.Data.SQLite
 Imports System.Reflection
+Imports System.Threading
 Imports Autodesk.Revit.UI
 
 ''' <summary>
@@ -90,6 +91,26 @@ Public Class MappingJobTests
         HostScript.WaitUntilEnabled(f, "okButton")
     End Sub
 
+    ''' <summary>
+    ''' Pastes into the grid as Ctrl+V does and returns what went wrong while the paste was saved:
+    ''' the grid or its import button open to the user, or the table the grid shows changed from
+    ''' another thread than the dialog's ("" when nothing did).
+    ''' </summary>
+    Private Shared Function Paste(ByVal f As Form, ByVal grid As String, ByVal button As String) As String
+        Dim wrong As String = ""
+        Dim ui As Thread = Thread.CurrentThread
+        Dim view As DataView = Table(f, grid).DefaultView
+        Dim changed As System.ComponentModel.ListChangedEventHandler = Sub(s, e)
+                                                                           If Thread.CurrentThread IsNot ui Then wrong &= "changed off the dialog's thread; "
+                                                                       End Sub
+        AddHandler view.ListChanged, changed
+        Key(f, grid, Keys.Control Or Keys.V)
+        If HostScript.Find(Of DataGridView)(f, grid).Enabled OrElse HostScript.Find(Of Button)(f, button).Enabled Then wrong &= "open while saved; "
+        WaitForSave(f)
+        RemoveHandler view.ListChanged, changed
+        Return wrong
+    End Function
+
     ''' <summary>Opens the export dialog, edits the tables with the action, and leaves with Cancel.</summary>
     Private Shared Sub Edit(ByVal model As String, ByVal action As Action(Of Form))
         Dim res As Result = New HostScript().
@@ -117,11 +138,13 @@ Public Class MappingJobTests
     Public Sub PastedRowsReachTheDatabaseShowAgainAndMapTheExport()
         Seed("GsRvt_Framing")
         Dim model As String = ExportJobTests.CopyModel()
+        Dim wrong As String = Nothing
         Edit(model, Sub(f)
                         Clipboard.SetText("CAT UB UB305x165x54" & vbTab & "UB305x165x40" & vbTab & "UB" & vbLf &
                                           "CAT CHS CHS168.3x10" & vbTab & "CHS168x8" & vbTab & "CHS" & vbLf)
-                        Key(f, "grdFraming", Keys.Control Or Keys.V)
+                        wrong = Paste(f, "grdFraming", "btnCsv_framing")
                     End Sub)
+        Assert.Equal("", wrong)
         Assert.Equal("CAT CHS CHS168.3x10|CHS168x8|CHS;CAT UB UB305x165x54|UB305x165x40|UB", Rows("GsRvt_Framing"))
 
         ' Opened again, the dialog holds the rows, and the export ("Mapping Database" first) uses them.
@@ -136,11 +159,13 @@ Public Class MappingJobTests
     <Fact>
     Public Sub PastedWindowsLinesLeaveNoCarriageReturnInTheFamily()
         Seed("GsRvt_Columns")
+        Dim wrong As String = Nothing
         Edit(ExportJobTests.CopyModel(), Sub(f)
                                              Clipboard.SetText("C1" & vbTab & "300x500" & vbTab & "Concrete-Rectangular-Column" & vbCrLf &
                                                                "C2" & vbTab & "300x500" & vbTab & "Concrete-Rectangular-Column" & vbCrLf)
-                                             Key(f, "grdColumn", Keys.Control Or Keys.V)
+                                             wrong = Paste(f, "grdColumn", "btnCsv_column")
                                          End Sub)
+        Assert.Equal("", wrong)
         Assert.Equal("C1|300x500|Concrete-Rectangular-Column;C2|300x500|Concrete-Rectangular-Column", Rows("GsRvt_Columns"))
     End Sub
 
