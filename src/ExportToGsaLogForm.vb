@@ -1330,6 +1330,12 @@ Partial Public Class ExportToGsaLogForm
 		bNoLocationPoint = False
 		Dim strStartREnd As String = ""
 		Dim strEndREnd As String = ""
+
+		' As for columns, only a beam with an analytical model is exported.
+		If (familyComponent.GetAnalyticalModel Is Nothing) Then
+			Return
+		End If
+
 		RevitUtil.GetPhysicalCoor(familyComponent, m_dataBuffer.m_bNoOffset, xyzStartPoint, xyzEndPoint, IEnumListFamComp, IEnumListFamComp_Arc, ICollCurvedListFamComp, m_dataBuffer.m_bExportElem)
 
 		' Instances whose point lists fail the minimum-point check are reported and produce no
