@@ -67,6 +67,7 @@ Public Class ExportToGsa
                 .ShowDialog()
             Catch ex As Exception
                 message = exForm.Text & " - failed."
+                exForm.Dispose()
                 Return Result.Failed
             End Try
 
@@ -77,6 +78,8 @@ Public Class ExportToGsa
             Next _Items
             m_bCreateSharedParameter = .ChkShared.Checked
         End With
+        ' Only the GSA object is used after this: the dialog itself is released.
+        exForm.Dispose()
 
         ' The export runs only when m_bDo is True after the dialog, and the form holds this
         ' command. Otherwise Succeeded is still returned without an export.
@@ -90,6 +93,8 @@ Public Class ExportToGsa
                 MessageBox.Show("Export failed")
                 message = ex.Message & ". " & exLogForm.Text & " - failed."
                 Return Result.Failed
+            Finally
+                exLogForm.Dispose()
             End Try
         End If
 

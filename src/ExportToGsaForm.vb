@@ -466,7 +466,11 @@ NorVarible:       i = i + 1
         ' Shift. The deletion is written to the database at once, unlike the column grid.
         If e.Control AndAlso e.KeyCode = Keys.Delete OrElse e.Shift AndAlso e.KeyCode = Keys.Delete OrElse e.KeyCode = Keys.Delete Then
             RevitUtil.DeleteRecord(grdFraming, MappingsDataSet.GsRvt_Framing)
-            GsRvt_FramingTableAdapter.Update(MappingsDataSet.GsRvt_Framing)
+            Try
+                GsRvt_FramingTableAdapter.Update(MappingsDataSet.GsRvt_Framing)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
+            End Try
 
         End If
 
@@ -619,8 +623,7 @@ NorVarible:       i = i + 1
 
             If dResult.Equals(DialogResult.OK) Then
                 ' The button is disabled before the import. It is enabled again by
-                ' EnableDisableImport or bw_RunWorkerCompleted, but only when the import returns
-                ' True.
+                ' bw_RunWorkerCompleted when the import returns True, else here.
                 btnCsv_framing.Enabled = False
                 Select Case RevitUtil.ImportCSV(MappingsDataSet.GsRvt_Framing, grdFraming)
 
@@ -628,12 +631,14 @@ NorVarible:       i = i + 1
                         Call UpdateFraming()
                     Case Else
                         framingSource()
+                        btnCsv_framing.Enabled = True
 
                 End Select
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+            btnCsv_framing.Enabled = True
 
         End Try
     End Sub

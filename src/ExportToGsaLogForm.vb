@@ -303,6 +303,7 @@ Partial Public Class ExportToGsaLogForm
 		If m_bDescMap Then
 			Dim mapForm As New ExportMappingForm(m_SectionMap, m_allElements, m_bDescMap)
 			mapForm.ShowDialog()
+			mapForm.Dispose()
 		End If
 
 		Me.AppendRtf(("\par"))
@@ -1800,6 +1801,7 @@ Partial Public Class ExportToGsaLogForm
 				Me.AppendRtf("\cf6  Option to map GSA section using section name shared parameter, but name is nothing " + familyComponent.Name + " at " + sLevelName + " - not exported\cf0 \par")
 			End If
 		Catch ex As Exception
+			Me.AppendRtf("\cf6 Column " + familyComponent.Name + " with Element ID " + familyComponent.Id.IntegerValue.ToString + " - not exported\cf0 \par")
 		End Try
 
 	End Sub
@@ -3607,9 +3609,16 @@ Partial Public Class ExportToGsaLogForm
 			' closed while the export runs.
 			saveLogButton.Enabled = False
 			closeButton.Enabled = False
-			GsaExport()
-			saveLogButton.Enabled = True
-			closeButton.Enabled = True
+			' A failed export still closes the GSA file and leaves the log usable.
+			Try
+				GsaExport()
+			Catch ex As Exception
+				m_gsaObj.GsaCloseFile()
+				Throw
+			Finally
+				saveLogButton.Enabled = True
+				closeButton.Enabled = True
+			End Try
 		End If
 	End Sub
 
