@@ -340,8 +340,8 @@ Public Class UpdateFromGsaLogForm
         'GSA file name appended to RTF
         AppendRtf("\b Update from \b0 " & sGsaFilename)
 
-        ' With alignment on, GSA coordinates for new instances are offset by the project base
-        ' point; otherwise the offset is zero.
+        ' With alignment on, GSA coordinates are offset by the project base point, for new and
+        ' existing instances, levels and grids alike; otherwise the offset is zero.
         If m_dataBuffer.m_bAlign = True Then
             Dim oPoint As IList(Of XYZ)
             oPoint = RevitUtil.GetProjectBasePoint(m_revitObj)
@@ -1067,8 +1067,9 @@ Public Class UpdateFromGsaLogForm
             'grid plane (assume cartesian grid plane for now)
             If False = m_gsaObj.GridPlane(iGrid, sGrPlName, sGrPlUid, elev) Then Continue For
 
-            'convert to metric or keep Imperial since Revit API uses FEET for length
-            elev = Math.Round(elev * m_gsaObj.m_cfLength, 4)
+            'convert to metric or keep Imperial since Revit API uses FEET for length, then shift
+            'by the origin as the import does
+            elev = Math.Round(elev * m_gsaObj.m_cfLength, 4) + Origin.Z
 
             'find Grid Plane in Revit (and therefore find the level)
             Dim level As Autodesk.Revit.DB.Level = CType(m_revitObj.ActiveUIDocument.Document.GetElement(sGrPlUid), Autodesk.Revit.DB.Level)
@@ -1343,6 +1344,9 @@ Public Class UpdateFromGsaLogForm
         End If
         theta1 *= Math.PI / 180.0
         theta2 *= Math.PI / 180.0
+        ' The start is shifted by the origin in GSA length, as the import places grid lines.
+        x0 += Origin.X / m_gsaObj.m_cfLength
+        y0 += Origin.Y / m_gsaObj.m_cfLength
 
         'find grid line by UID
         Dim grid As Autodesk.Revit.DB.Grid = CType(m_revitObj.ActiveUIDocument.Document.GetElement(sRevitGridName), Autodesk.Revit.DB.Grid)
@@ -1427,6 +1431,8 @@ Public Class UpdateFromGsaLogForm
         ' Both angles are read in degrees and converted to radians, so 90 becomes about
         ' 1.5708.
         theta2 *= Math.PI / 180.0
+        x0 += Origin.X / m_gsaObj.m_cfLength
+        y0 += Origin.Y / m_gsaObj.m_cfLength
         'grid line type (arc or line)
         Dim grid As Autodesk.Revit.DB.Grid = Nothing
 
@@ -3292,13 +3298,13 @@ Public Class UpdateFromGsaLogForm
         Dim x As Double = 0, y As Double = 0, z As Double = 0
 
 
-        ' Coordinates are only scaled by the length factor, and no Origin is added here.
-        ' Example: node (1, 2, 3) with a factor of 3.28084 becomes (3.28084, 6.56168,
-        ' 9.84252).
+        ' Coordinates are scaled by the length factor, then shifted by Origin as new instances
+        ' are. Example: node (1, 2, 3) with a factor of 3.28084 and no alignment becomes
+        ' (3.28084, 6.56168, 9.84252).
         m_gsaObj.ExtractNodeCoor(node.ToString(), x, y, z)
         Dim oXYZ As New XYZ(x, y, z)
         'convert to metric or keep Imperial - since revit API uses FEET for length
-        oXYZ = oXYZ * m_gsaObj.m_cfLength
+        oXYZ = oXYZ * m_gsaObj.m_cfLength + Origin
         Return oXYZ
     End Function
 

@@ -235,4 +235,14 @@ Public Class UpdateJobTests
         Update(model, Nothing, False)
         Assert.Equal(Math.PI / 6, Number(Record(model, "FamilyInstance", 22), "P:STRUCTURAL_BEND_DIR_ANGLE"), 4)
     End Sub
+    <Fact>
+    Public Sub AlignedMembersLevelsAndGridsStayOnTheNextUpdate()
+        Dim model As String = ExportedModel()
+        File.WriteAllLines(model, File.ReadAllLines(model).Select(Function(l) If(l.StartsWith("BasePoint"), l.Replace("East=0", "East=10"), l)))
+        EditGsa(model, "MEMB,4,", Function(f) String.Join(",", f) & vbLf & "MEMB,5,,2,BEAM,STEEL,2 6,0,0,FFFFFF,FFFFFF,0 0 0,0 0 0,0,")
+        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkAlign").Checked = True, False)
+        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkAlign").Checked = True, False)
+        Assert.Contains("Curve=Line(10,0,13.12", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
+        Assert.Contains("Curve=Line(10,", Record(model, "Grid", 3))
+    End Sub
 End Class
