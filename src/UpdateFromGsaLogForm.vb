@@ -1036,8 +1036,11 @@ Public Class UpdateFromGsaLogForm
                    & "'" & " translated to " & symSec.SymbolName & "\par")
             End If
 
-            'Store the Revit symbol against the GSA section
-            m_gsaObj.SetSectionSid(pair.Key, symSec.uid, symSec.Usage, m_bNameMap, m_bDescMap)
+            'Store the Revit symbol against the GSA section; in UID mode a section left without a
+            'family type (the mapping cancelled) keeps the SID it has
+            If String.IsNullOrEmpty(symSec.uid) = False OrElse m_bNameMap OrElse m_bDescMap Then
+                m_gsaObj.SetSectionSid(pair.Key, symSec.uid, symSec.Usage, m_bNameMap, m_bDescMap)
+            End If
 
         Next
 

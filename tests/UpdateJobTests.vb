@@ -245,4 +245,20 @@ Public Class UpdateJobTests
         Assert.Contains("Curve=Line(10,0,13.12", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
         Assert.Contains("Curve=Line(10,", Record(model, "Grid", 3))
     End Sub
+
+    <Fact>
+    Public Sub CancelledSectionMappingKeepsTheSectionSid()
+        ' The CHS type and its brace deleted in Revit: the update asks for a type for the CHS section.
+        Dim model As String = ExportedModel()
+        File.WriteAllLines(model, File.ReadAllLines(model).Where(Function(l) Not l.StartsWith("FamilySymbol Id=14 ") AndAlso Not l.StartsWith("FamilyInstance Id=23 ")))
+        Dim res As Result = New HostScript().Answer("Warning", Sub(f) f.AcceptButton.PerformClick()).
+            Answer("Update from Pellenex GSA", Sub(f)
+                                                   HostScript.Find(Of TextBox)(f, "TextBox_Tolerance").Text = "10"
+                                                   HostScript.Find(Of Button)(f, "okButton").PerformClick()
+                                               End Sub).
+            Answer("Import from Pellenex GSA : Mappings", Sub(f) WizardButton(f, "Cancel").PerformClick()).
+            CloseLog("Update from Pellenex GSA - Log").Run("UpdateFromGsa", model, {Path.Combine(Path.GetDirectoryName(model), "lib")})
+        Assert.Equal(Result.Succeeded, res)
+        Assert.EndsWith(",00000000-0000-0000-0000-00000000000e", File.ReadAllLines(Path.ChangeExtension(model, "gwb")).First(Function(l) l.StartsWith("PROP_SEC,3,")))
+    End Sub
 End Class
