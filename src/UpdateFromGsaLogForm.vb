@@ -2682,6 +2682,10 @@ Public Class UpdateFromGsaLogForm
             End If
         End If
 
+        ' The offsets are converted to Revit units before they are compared or written, as for
+        ' framing.
+        m_gsaObj.ChangeUnits(pStart)
+        m_gsaObj.ChangeUnits(pEnd)
         If RevitUtil.VerticalColumn(column) Then
             UpdateVerticalColumn(iElem, column, iNodeList(0), iNodeList(1), x2, New XYZ(pStart(0), pStart(1), pStart(2)), New XYZ(pEnd(0), pEnd(1), pEnd(2)))
         Else

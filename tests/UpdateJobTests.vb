@@ -247,6 +247,20 @@ Public Class UpdateJobTests
     End Sub
 
     <Fact>
+    Public Sub ColumnOffsetsAreWrittenInRevitUnits()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MEMB,1,", Function(f)
+                                      f(11) = "0 0 0.1"
+                                      f(12) = "0 0 0.2"
+                                      Return String.Join(",", f)
+                                  End Function)
+        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkOffset").Checked = True, False)
+        Dim column As String = Record(model, "FamilyInstance", 20)
+        Assert.Contains("Offset0=(0,0,0.328", column)
+        Assert.Contains("Offset1=(0,0,0.656", column)
+    End Sub
+
+    <Fact>
     Public Sub CancelledSectionMappingKeepsTheSectionSid()
         ' The CHS type and its brace deleted in Revit: the update asks for a type for the CHS section.
         Dim model As String = ExportedModel()
