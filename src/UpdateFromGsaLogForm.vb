@@ -2368,6 +2368,8 @@ Public Class UpdateFromGsaLogForm
         'to another class that expects an 1d/2d element
         If socMember.Equals("MEMBER") Then
             m_sEnt = "EL"
+            ' An element imported again here is typed from the element table, as in ImportExplicitElement.
+            m_gsaObj.SelType = GsaComUtil.EntType.eType_ELEMENT
         End If
         For iElem_2 As Integer = 0 To iNumElemInGrp - 1
 
@@ -2388,7 +2390,7 @@ Public Class UpdateFromGsaLogForm
                 'if element is not found (because the Revit object has changed), then re-create the element
 
                 If (String.IsNullOrEmpty(sUid)) OrElse (instance Is Nothing) Then
-                    ImportGsaEntity(iEntId)
+                    ImportGsaEntity(iEntId, True, iElem)
                     Continue For
                 End If
 
@@ -2403,6 +2405,7 @@ Public Class UpdateFromGsaLogForm
         Next
         'restoring the value
         m_sEnt = socMember
+        If socMember.Equals("MEMBER") Then m_gsaObj.SelType = GsaComUtil.EntType.eType_MEMBER
     End Sub
 
     Private Sub UpdateEntity(ByVal iElem As Integer, Optional ByVal IsExplicit As Boolean = False, Optional ByVal OriginMembEleIndex As Integer = -1, Optional ByVal iEntity As String = "")

@@ -275,4 +275,15 @@ Public Class UpdateJobTests
         Assert.Equal(Result.Succeeded, res)
         Assert.EndsWith(",00000000-0000-0000-0000-00000000000e", File.ReadAllLines(Path.ChangeExtension(model, "gwb")).First(Function(l) l.StartsWith("PROP_SEC,3,")))
     End Sub
+
+    <Fact>
+    Public Sub AnElementOfAnExplicitMemberDeletedInRevitIsImportedAgainAsABeam()
+        Dim model As String = ExportedModel()
+        EditGsa(model, "MEMB,4,", Function(f) String.Join(",", f) & vbLf & "MEMB,5,,2,EXPLICIT,STEEL,1 2" & vbLf & "EL,1,2,6 5" & vbLf & "EL,2,2,5 4")
+        Update(model, Nothing, False)
+        Dim last As String = File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance"))
+        File.WriteAllLines(model, File.ReadAllLines(model).Where(Function(l) l <> last))
+        Update(model, Nothing, False)
+        Assert.Contains("Structural=Beam", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
+    End Sub
 End Class
