@@ -2986,7 +2986,7 @@ Public Class UpdateFromGsaLogForm
 
         Dim arv As Curve = Nothing
         If m_gsaObj.IsCurve(memtype) = True Then
-            If pElemmHaunch.Count > 1 Then
+            If pElemmHaunch.Count > 2 Then
                 Dim Revitpstart As XYZ = RevitUtil.GetArcPoint(pElemmHaunch.Item(0)).Item(0)
                 Dim Revitpcorner As XYZ = RevitUtil.GetArcPoint(pElemmHaunch.Item(1)).Item(1)
                 Dim Revitend As XYZ = RevitUtil.GetArcPoint(pElemmHaunch.Item(2)).Item(2)
