@@ -643,12 +643,12 @@ Public Class SectionMappingForm
       lblrowwarnings.Visible = CheckEMptyColumn()
    End Sub
    Private Sub btnAddmissing_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddmissing.MouseHover
-      Dim toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip()
       toolTip1.SetToolTip(Me.btnAddmissing, "This will add missing section in mapping table.")
    End Sub
 
    Private Sub btnBestGuess_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnBestGuess.MouseHover
-      Dim toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip()
       toolTip1.SetToolTip(Me.btnBestGuess, "This will add missing section in mapping table with best match of Revit family.")
    End Sub
 
@@ -660,7 +660,7 @@ Public Class SectionMappingForm
       UpdateMappingDB()
    End Sub
    Private Sub btnUpdate_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnUpdate.MouseHover
-      Dim toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip()
       toolTip1.SetToolTip(Me.btnUpdate, "Update the changes made in Framing and column mapping table.")
    End Sub
 
@@ -778,7 +778,6 @@ Public Class SectionMappingForm
          grdFraming.Enabled = False
          btnImportCol.Enabled = False
          btnExportCol.Enabled = False
-         bImportFraming = False
          lblImortFraming.ForeColor = System.Drawing.Color.Green
          lblcolumnImport.ForeColor = System.Drawing.Color.Green
 
@@ -1039,6 +1038,7 @@ Public Class SectionMappingForm
             dropWidth = newWidth
          End If
       Next
+      g.Dispose()
       senderComboBox.DropDownWidth = dropWidth
       ' Copying the width to the column lets later editing controls open at the same width.
       typeName.DropDownWidth = dropWidth
