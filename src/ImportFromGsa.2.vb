@@ -116,6 +116,7 @@ Public Class UpdateFromGsa
     m_strH = ufg.cbHoz.GetItemText(ufg.cbHoz.SelectedItem)
     m_strI = ufg.cbInc.GetItemText(ufg.cbInc.SelectedItem)
     m_bMemberType = ufg.chkMemberType.Checked
+    ufg.Dispose()
     ' The combo and checkbox values above are read however the dialog closed; only m_bDo decides
     ' whether the update and log run.
     If m_bDo Then
@@ -135,6 +136,8 @@ Public Class UpdateFromGsa
         MessageBox.Show("Update failed")
         message = ex.Message & ". " & log.Text & " - failed."
         Return Result.Failed
+      Finally
+        log.Dispose()
       End Try
       trans.Commit()
     End If
