@@ -625,6 +625,7 @@ Public Class ImportFromGsaForm
             End If
 
         Catch ex As Exception
+            MessageBox.Show("The mapping database was not updated: " & ex.Message, "Update warnings")
             Return False
         End Try
 
@@ -757,11 +758,12 @@ Public Class ImportFromGsaForm
         Next row
 
         ' Combo items come from ListName, the same text used as keys in m_listGSALists. A name
-        ' that is not found leaves the list number at 0.
+        ' that is not found, or no name when the file has no list of the layer, leaves the list
+        ' number at 0.
         If (RadioButton_GSAList.Checked) Then
             Dim gsaListName As String = Me.ComboBox_GSALists.SelectedItem
             Dim intListNo As Integer
-            m_listGSALists.TryGetValue(gsaListName, intListNo)
+            If gsaListName IsNot Nothing Then m_listGSALists.TryGetValue(gsaListName, intListNo)
             m_listEntities = m_gsaObj.ListItemsInList(intListNo)
         End If
 
@@ -995,9 +997,8 @@ Public Class ImportFromGsaForm
                 If (Me.grdMissing.Rows(iCount).Cells(colUsage.Name).Value.Equals("Column")) Then
                     direcRowNum = FindExistingGSADescription(grdColumn, Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value.ToString())
                     If (direcRowNum > -1) Then
-                        ' The grid row index is used directly as the DataTable row index. This
-                        ' relies on the grid and the table staying in the same row order.
-                        directColumnRow = MappingsDataSet.GsRvt_Columns.Rows(direcRowNum)
+                        ' The row is the one the grid shows at that index, whatever the grid's sort.
+                        directColumnRow = CType(grdColumn.Rows(direcRowNum).DataBoundItem, DataRowView).Row
                         directColumnRow(0) = Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value
                         ' The type and family are blanked here, so the row has empty cells.
                         ' RemoveRowWithEmptyColumn deletes such rows on the next Next click unless
@@ -1016,7 +1017,7 @@ Public Class ImportFromGsaForm
                 Else
                     direcRowNum = FindExistingGSADescription(grdFraming, Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value.ToString())
                     If (direcRowNum > -1) Then
-                        directColumnRow = MappingsDataSet.GsRvt_Framing.Rows(direcRowNum)
+                        directColumnRow = CType(grdFraming.Rows(direcRowNum).DataBoundItem, DataRowView).Row
                         directColumnRow(0) = Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value
                         directColumnRow(1) = ""
                         directColumnRow(2) = ""
@@ -1054,7 +1055,7 @@ Public Class ImportFromGsaForm
                 If (Me.grdMissing.Rows(iCount).Cells(colUsage.Name).Value.Equals("Column")) Then
                     direcRowNum = FindExistingGSADescription(grdColumn, Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value.ToString())
                     If (direcRowNum > -1) Then
-                        directColumnRow = MappingsDataSet.GsRvt_Columns.Rows(direcRowNum)
+                        directColumnRow = CType(grdColumn.Rows(direcRowNum).DataBoundItem, DataRowView).Row
                         directColumnRow(0) = Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value
                         directColumnRow(1) = s(0).Trim()
                         directColumnRow(2) = s(1).Trim()
@@ -1068,7 +1069,7 @@ Public Class ImportFromGsaForm
                 Else
                     direcRowNum = FindExistingGSADescription(grdFraming, Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value.ToString())
                     If (direcRowNum > -1) Then
-                        directColumnRow = MappingsDataSet.GsRvt_Framing.Rows(direcRowNum)
+                        directColumnRow = CType(grdFraming.Rows(direcRowNum).DataBoundItem, DataRowView).Row
                         directColumnRow(0) = Me.grdMissing.Rows(iCount).Cells(colGSASecDesc.Name).Value
                         directColumnRow(1) = s(0).Trim()
                         directColumnRow(2) = s(1).Trim()
@@ -1207,7 +1208,6 @@ Public Class ImportFromGsaForm
             Me.grdFraming.Enabled = False
             Me.btnImportCol.Enabled = False
             Me.btnExportCol.Enabled = False
-            bImportFraming = False
             lblImortFraming.ForeColor = System.Drawing.Color.Green
             lblcolumnImport.ForeColor = System.Drawing.Color.Green
 

@@ -1,3 +1,4 @@
+Imports System.Data.SQLite
 Imports Autodesk.Revit.UI
 
 ''' <summary>The import job, run from the host start with its dialogs answered.</summary>
@@ -55,9 +56,11 @@ Public Class ImportJobTests
     ''' Runs the import on the model with the library beside it: answers the warning, sets the
     ''' options, lets mapping act on the mappings step (after the mapping database is emptied) and
     ''' finish on the last step, answers the question about unmapped sections when asked to, closes the log.
+    ''' With dialogs, the mappings step is left to the steps that dialogs adds (one of them clicks Next).
     ''' </summary>
     Public Shared Function Import(ByVal model As String, ByVal o As Options, Optional ByVal mapping As Action(Of Form) = Nothing,
-                                  Optional ByVal finish As Action(Of Form) = Nothing, Optional ByVal unmappedAnswer As String = Nothing) As Result
+                                  Optional ByVal finish As Action(Of Form) = Nothing, Optional ByVal unmappedAnswer As String = Nothing,
+                                  Optional ByVal dialogs As Action(Of HostScript) = Nothing) As Result
         Dim dir As String = Path.GetDirectoryName(model)
         Dim script As HostScript = New HostScript().
             Answer("Warning", Sub(f) FindButton(f, "Yes").PerformClick()).
@@ -75,9 +78,10 @@ Public Class ImportJobTests
             Answer("Import from Pellenex GSA : Mappings", Sub(f)
                                                               ClearMappings(f)
                                                               If mapping IsNot Nothing Then mapping(f)
-                                                              FindButton(f, "Next >").PerformClick()
-                                                          End Sub).
-            Answer("Import from Pellenex GSA : Mapped Sections", Sub(f)
+                                                              If dialogs Is Nothing Then FindButton(f, "Next >").PerformClick()
+                                                          End Sub)
+        If dialogs IsNot Nothing Then dialogs(script)
+        script.Answer("Import from Pellenex GSA : Mapped Sections", Sub(f)
                                                                      If finish IsNot Nothing Then finish(f)
                                                                      ' Clicked once this step is done, so that the next step can answer its question.
                                                                      f.BeginInvoke(New Action(Sub() FindButton(f, "Finish").PerformClick()))
@@ -135,6 +139,74 @@ Public Class ImportJobTests
             Assert.Contains(rec.Split(","c).Last(), uids)
         Next
         Assert.Contains("translated to CHS>CHS168x8", File.ReadAllText(Path.ChangeExtension(model, "rtf")))
+    End Sub
+
+    <Fact>
+    Public Sub SuggestedMatchInASortedGridUpdatesTheRowOfItsSection()
+        Dim kept As String = ""
+        Dim res As Result = Import(CopyData(), New Options(),
+            Sub(f)
+                Dim t As DataTable = Table(f, "grdFraming")
+                t.Rows.Add("STD%CHS(mm)%168%8", "old", "old")
+                t.Rows.Add("ZZ", "tz", "fz")
+                Dim g As DataGridView = HostScript.Find(Of DataGridView)(f, "grdFraming")
+                g.Sort(g.Columns(0), System.ComponentModel.ListSortDirection.Descending)
+                FindButton(f, "Add suggested match to the mappings table").PerformClick()
+                kept = String.Join("|", t.Rows.Find("ZZ").ItemArray)
+                Dim row As DataRow = t.Rows.Find("STD%CHS(mm)%168%8")
+                row(1) = "CHS168x8"
+                row(2) = "CHS"
+            End Sub)
+        Assert.Equal(Result.Succeeded, res)
+        Assert.Equal("ZZ|tz|fz", kept)
+    End Sub
+
+    <Fact>
+    Public Sub FramingCsvImportReportsOnTheFramingLabel()
+        Dim model As String = CopyData()
+        Dim csv As String = Path.Combine(Path.GetDirectoryName(model), "framing.csv")
+        File.WriteAllText(csv, "GSA_Section_Description,Revit_Family_Type,Revit_Family" & vbLf & "STD%CHS(mm)%168%8,CHS168x8,CHS" & vbLf)
+        Dim shown As String = ""
+        Dim res As Result = Import(model, New Options(), Sub(f) MappingJobTests.Click(f, "btnImportFram"), dialogs:=
+            Sub(script)
+                script.Answer("Warning", Sub(f) MappingJobTests.Click(f, "OK")).
+                    Answer("Open File Dialog", Sub(f) MappingJobTests.FileName(f, csv, "Open")).
+                    Answer("Import from Pellenex GSA : Mappings", Sub(f)
+                                                                      HostScript.WaitUntilEnabled(f, "btnImportFram")
+                                                                      Dim label As Label = HostScript.Find(Of Label)(f, "lblImortFraming")
+                                                                      shown = label.Visible & " " & label.Text
+                                                                      FindButton(f, "Next >").PerformClick()
+                                                                  End Sub)
+            End Sub)
+        Assert.Equal(Result.Succeeded, res)
+        Assert.Equal("True Succesfully imported", shown)
+    End Sub
+
+    <Fact>
+    Public Sub FailedSaveOfTheMappingsOnNextIsReported()
+        ' Another session has written the description since the wizard read the database.
+        Dim desc As String = "Taken " & Guid.NewGuid().ToString("N")
+        Dim res As Result = Import(CopyData(), New Options(),
+            Sub(f)
+                Using cn As New SQLiteConnection("Data Source=" & New Pellenex.Gsa.DotNetHelpers.GsaComUtil().MappingPath)
+                    cn.Open()
+                    Using cmd As New SQLiteCommand("INSERT INTO GsRvt_Columns VALUES (@desc, 't', 'f')", cn)
+                        cmd.Parameters.AddWithValue("@desc", desc)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                End Using
+                Table(f, "grdColumn").Rows.Add(desc, "t", "f")
+                f.BeginInvoke(New Action(Sub() FindButton(f, "Next >").PerformClick()))
+            End Sub, dialogs:=Sub(script) script.Answer("Update warnings", Sub(f) FindButton(f, "OK").PerformClick()))
+        Assert.Equal(Result.Succeeded, res)
+    End Sub
+
+    <Fact>
+    Public Sub ListOptionWithNoListOfTheLayerDoesNotStopFinish()
+        ' The file's lists are all of elements, so the member layer offers none.
+        Dim model As String = CopyData("LIST,1,Frame,ELEMENT,1 4" & vbLf)
+        Assert.Equal(Result.Succeeded, Import(model, New Options With {.List = True}))
+        Assert.Equal(6, Records(model, "FamilyInstance").Length)
     End Sub
 
     <Fact>

@@ -71,7 +71,7 @@ Public Class MappingJobTests
     End Sub
 
     ''' <summary>Clicks the button with the text once the current step is done (it may open a dialog).</summary>
-    Private Shared Sub Click(ByVal f As Form, ByVal text As String)
+    Public Shared Sub Click(ByVal f As Form, ByVal text As String)
         Dim b As Button = AllButtons(f).First(Function(o) o.Text = text OrElse o.Name = text)
         f.BeginInvoke(Sub() b.PerformClick())
     End Sub
@@ -81,7 +81,7 @@ Public Class MappingJobTests
     End Function
 
     ''' <summary>Answers a file dialog with the path.</summary>
-    Private Shared Sub FileName(ByVal f As Form, ByVal path As String, ByVal button As String)
+    Public Shared Sub FileName(ByVal f As Form, ByVal path As String, ByVal button As String)
         f.Controls.OfType(Of ComboBox)().First(Function(o) o.GetType() Is GetType(ComboBox) AndAlso o.DropDownStyle <> ComboBoxStyle.DropDownList).Text = path
         Click(f, button)
     End Sub
