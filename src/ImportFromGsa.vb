@@ -62,6 +62,7 @@ Public Class ImportFromGsa
         ' Closing the dialog any other way than OK, including the window's close button, cancels
         ' the command.
         If DialogResult.OK <> importFromGsaForm.DialogResult Then
+            importFromGsaForm.Dispose()
             Return Result.Cancelled
         End If
 
@@ -81,6 +82,8 @@ Public Class ImportFromGsa
                                                                              importFromGsaForm.m_descMap,
                                                                              importFromGsaForm.m_listEntities)
         importFromGsaLogForm.ShowDialog()
+        importFromGsaLogForm.Dispose()
+        importFromGsaForm.Dispose()
 
         ' Succeeded lets Revit commit whatever the import changed.
         Return Result.Succeeded

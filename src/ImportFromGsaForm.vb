@@ -914,12 +914,12 @@ Public Class ImportFromGsaForm
     End Sub
 
     Private Sub btnAddmissing_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddmissing.MouseHover
-        Dim toolTip1 As New ToolTip()
+        Dim toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnAddmissing, "This will add missing section in mapping table.")
     End Sub
 
     Private Sub btnBestGuess_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBestGuess.MouseHover
-        Dim toolTip1 As New ToolTip()
+        Dim toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnBestGuess, "This will add missing section in mapping table with best match of Revit family.")
     End Sub
 
@@ -1109,7 +1109,7 @@ Public Class ImportFromGsaForm
     End Function
 
     Private Sub btnUpdate_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdate.MouseHover
-        Dim toolTip1 As New ToolTip()
+        Dim toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnUpdate, "Update the changes made in Framing and column mapping table.")
     End Sub
 
@@ -1172,7 +1172,7 @@ Public Class ImportFromGsaForm
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -1194,7 +1194,7 @@ Public Class ImportFromGsaForm
             lblImortFraming.Visible = False
             lblcolumnImport.Visible = True
         End If
-        ' While a background save runs, the mapping step is locked: wizard navigation, grids,
+        ' While a background save runs, the mapping step is locked: wizard navigation, grids, update,
         ' import and export. Because the import buttons are disabled, no second worker can replace
         ' bw while the first is using it.
         If bBefore.Equals(True) Then
@@ -1208,6 +1208,7 @@ Public Class ImportFromGsaForm
             Me.grdFraming.Enabled = False
             Me.btnImportCol.Enabled = False
             Me.btnExportCol.Enabled = False
+            Me.btnUpdate.Enabled = False
             lblImortFraming.ForeColor = System.Drawing.Color.Green
             lblcolumnImport.ForeColor = System.Drawing.Color.Green
 
@@ -1222,6 +1223,7 @@ Public Class ImportFromGsaForm
             Me.btnExportUnmapped.Enabled = True
             Me.btnImportCol.Enabled = True
             Me.btnExportCol.Enabled = True
+            Me.btnUpdate.Enabled = True
 
         End If
 
@@ -1461,6 +1463,7 @@ Public Class ImportFromGsaForm
                 width = newWidth
             End If
         Next
+        g.Dispose()
 
         comboBox.DropDownWidth = width
         ' Setting the column width as well makes other cells open at this width.
