@@ -1302,7 +1302,8 @@ Public Class ImportFromGsaForm
         Else
             ' Perform a time consuming operation and report progress.
             Try
-                GsRvt_FramingTableAdapter.Update(Me.MappingsDataSet.GsRvt_Framing)
+                ' The table is bound to the grid, so it is written on the UI thread while the worker waits.
+                Me.Invoke(New MethodInvoker(Sub() GsRvt_FramingTableAdapter.Update(Me.MappingsDataSet.GsRvt_Framing)))
             Catch ex As Exception
                 bImportOk = False
             End Try
@@ -1335,7 +1336,8 @@ Public Class ImportFromGsaForm
         Else
             ' Perform a time consuming operation and report progress.
             Try
-                GsRvt_ColumnsTableAdapter.Update(Me.MappingsDataSet.GsRvt_Columns)
+                ' As for the framing table, the bound table is written on the UI thread.
+                Me.Invoke(New MethodInvoker(Sub() GsRvt_ColumnsTableAdapter.Update(Me.MappingsDataSet.GsRvt_Columns)))
             Catch ex As Exception
                 bImportOk = False
             End Try
