@@ -914,12 +914,12 @@ Public Class ImportFromGsaForm
     End Sub
 
     Private Sub btnAddmissing_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddmissing.MouseHover
-        Dim toolTip1 As New ToolTip(Me.components)
+        Static toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnAddmissing, "This will add missing section in mapping table.")
     End Sub
 
     Private Sub btnBestGuess_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBestGuess.MouseHover
-        Dim toolTip1 As New ToolTip(Me.components)
+        Static toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnBestGuess, "This will add missing section in mapping table with best match of Revit family.")
     End Sub
 
@@ -1109,7 +1109,7 @@ Public Class ImportFromGsaForm
     End Function
 
     Private Sub btnUpdate_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdate.MouseHover
-        Dim toolTip1 As New ToolTip(Me.components)
+        Static toolTip1 As New ToolTip(Me.components)
         toolTip1.SetToolTip(btnUpdate, "Update the changes made in Framing and column mapping table.")
     End Sub
 

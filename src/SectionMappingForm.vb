@@ -643,12 +643,12 @@ Public Class SectionMappingForm
       lblrowwarnings.Visible = CheckEMptyColumn()
    End Sub
    Private Sub btnAddmissing_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnAddmissing.MouseHover
-      Static toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip(Me.components)
       toolTip1.SetToolTip(Me.btnAddmissing, "This will add missing section in mapping table.")
    End Sub
 
    Private Sub btnBestGuess_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnBestGuess.MouseHover
-      Static toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip(Me.components)
       toolTip1.SetToolTip(Me.btnBestGuess, "This will add missing section in mapping table with best match of Revit family.")
    End Sub
 
@@ -660,7 +660,7 @@ Public Class SectionMappingForm
       UpdateMappingDB()
    End Sub
    Private Sub btnUpdate_MouseHover(ByVal sender As Object, ByVal e As EventArgs) Handles btnUpdate.MouseHover
-      Static toolTip1 As New ToolTip()
+      Static toolTip1 As New ToolTip(Me.components)
       toolTip1.SetToolTip(Me.btnUpdate, "Update the changes made in Framing and column mapping table.")
    End Sub
 
