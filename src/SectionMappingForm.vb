@@ -122,7 +122,7 @@ Public Class SectionMappingForm
 
 
    ''' <summary>
-   ''' Any exception during the save returns False. When MappingPath is empty, rows are still pruned
+   ''' Any exception during the save is shown and returns False. When MappingPath is empty, rows are still pruned
    ''' from the grids but nothing is written.
    ''' </summary>
    Private Function UpdateMappingDB() As Boolean
@@ -136,6 +136,7 @@ Public Class SectionMappingForm
          End If
 
       Catch ex As Exception
+         MessageBox.Show("The mapping database was not updated: " & ex.Message, "Update warnings")
          Return False
       End Try
 
@@ -742,7 +743,7 @@ Public Class SectionMappingForm
             End If
          End If
       Catch ex As Exception
-
+         MessageBox.Show(ex.Message)
       End Try
    End Sub
    Private Sub btnExport_Click(sender As Object, e As System.EventArgs) Handles btnExportFram.Click
