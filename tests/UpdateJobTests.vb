@@ -126,15 +126,20 @@ Public Class UpdateJobTests
     <Fact>
     Public Sub OffsetsActWhenTicked()
         Dim model As String = ExportedModel()
-        EditGsa(model, "MEMB,3,", Function(f)
-                                      f(11) = "0 0 0.1"
-                                      f(12) = "0 0 0.2"
-                                      Return String.Join(",", f)
-                                  End Function)
+        For Each key As String In {"MEMB,3,", "MEMB,1,"}
+            EditGsa(model, key, Function(f)
+                                    f(11) = "0 0 0.1"
+                                    f(12) = "0 0 0.2"
+                                    Return String.Join(",", f)
+                                End Function)
+        Next
         Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkOffset").Checked = True, False)
-        Dim beam As String = Record(model, "FamilyInstance", 22)
-        Assert.Contains("Offset0=(0,0,0.328", beam)
-        Assert.Contains("Offset1=(0,0,0.656", beam)
+        ' A column's offsets are converted to Revit units as a beam's are.
+        For Each id As Integer In {22, 20}
+            Dim member As String = Record(model, "FamilyInstance", id)
+            Assert.Contains("Offset0=(0,0,0.328", member)
+            Assert.Contains("Offset1=(0,0,0.656", member)
+        Next
     End Sub
 
     <Fact>
@@ -244,20 +249,6 @@ Public Class UpdateJobTests
         Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkAlign").Checked = True, False)
         Assert.Contains("Curve=Line(10,0,13.12", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
         Assert.Contains("Curve=Line(10,", Record(model, "Grid", 3))
-    End Sub
-
-    <Fact>
-    Public Sub ColumnOffsetsAreWrittenInRevitUnits()
-        Dim model As String = ExportedModel()
-        EditGsa(model, "MEMB,1,", Function(f)
-                                      f(11) = "0 0 0.1"
-                                      f(12) = "0 0 0.2"
-                                      Return String.Join(",", f)
-                                  End Function)
-        Update(model, Sub(f) HostScript.Find(Of CheckBox)(f, "chkOffset").Checked = True, False)
-        Dim column As String = Record(model, "FamilyInstance", 20)
-        Assert.Contains("Offset0=(0,0,0.328", column)
-        Assert.Contains("Offset1=(0,0,0.656", column)
     End Sub
 
     <Fact>
