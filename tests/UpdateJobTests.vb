@@ -231,6 +231,11 @@ Public Class UpdateJobTests
         Assert.Contains("Structural=Beam", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
         Update(model, Nothing, False)
         Assert.Equal(count, File.ReadAllLines(model).Count(Function(l) l.StartsWith("FamilyInstance")))
+        ' An element deleted in Revit is imported again as the beam it was.
+        Dim last As String = File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance"))
+        File.WriteAllLines(model, File.ReadAllLines(model).Where(Function(l) l <> last))
+        Update(model, Nothing, False)
+        Assert.Contains("Structural=Beam", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
     End Sub
     <Fact>
     Public Sub TheOrientationFromGsaReplacesTheBeamsAngle()
@@ -265,16 +270,5 @@ Public Class UpdateJobTests
             CloseLog("Update from Pellenex GSA - Log").Run("UpdateFromGsa", model, {Path.Combine(Path.GetDirectoryName(model), "lib")})
         Assert.Equal(Result.Succeeded, res)
         Assert.EndsWith(",00000000-0000-0000-0000-00000000000e", File.ReadAllLines(Path.ChangeExtension(model, "gwb")).First(Function(l) l.StartsWith("PROP_SEC,3,")))
-    End Sub
-
-    <Fact>
-    Public Sub AnElementOfAnExplicitMemberDeletedInRevitIsImportedAgainAsABeam()
-        Dim model As String = ExportedModel()
-        EditGsa(model, "MEMB,4,", Function(f) String.Join(",", f) & vbLf & "MEMB,5,,2,EXPLICIT,STEEL,1 2" & vbLf & "EL,1,2,6 5" & vbLf & "EL,2,2,5 4")
-        Update(model, Nothing, False)
-        Dim last As String = File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance"))
-        File.WriteAllLines(model, File.ReadAllLines(model).Where(Function(l) l <> last))
-        Update(model, Nothing, False)
-        Assert.Contains("Structural=Beam", File.ReadAllLines(model).Last(Function(l) l.StartsWith("FamilyInstance")))
     End Sub
 End Class
