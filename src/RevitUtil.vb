@@ -301,8 +301,8 @@ Public Class RevitUtil
     oParameter = Nothing
     iterParameter.Reset()
     Dim bParameterFound As Boolean
-    Dim twa As Hashtable
-    twa = New Hashtable
+    Dim parameterNames As Hashtable
+    parameterNames = New Hashtable
     Dim i As Integer
     i = 0
 
@@ -314,7 +314,7 @@ Public Class RevitUtil
       oUnknownObj = iterParameter.Current
       If TypeOf (oUnknownObj) Is Parameter Then
         oParameter = CType(oUnknownObj, Parameter)
-        twa.Add(i, oParameter.Definition.Name)
+        parameterNames.Add(i, oParameter.Definition.Name)
         i += 1
       End If
       If (bParameterNameFound = True) Then
