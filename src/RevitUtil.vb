@@ -272,12 +272,12 @@ Public Class RevitUtil
       If usage.Equals(GsaComUtil.SectionUsage.ASColumn) Then
         ' The description is bound as a parameter, so quotes and % in it are matched literally.
         Dim cmdColumns As New SQLiteCommand("Select Revit_Family,Revit_Family_Type From GsRvt_Columns where GSA_Section_Description=@desc", cnMap)
-        cmdColumns.Parameters.AddWithValue("@desc", cName.ToString)
+        cmdColumns.Parameters.AddWithValue("@desc", cName)
         sdaCategory = New SQLiteDataAdapter(cmdColumns)
 
       Else
         Dim cmdFraming As New SQLiteCommand("Select Revit_Family,Revit_Family_Type From GsRvt_Framing where GSA_Section_Description=@desc", cnMap)
-        cmdFraming.Parameters.AddWithValue("@desc", cName.ToString)
+        cmdFraming.Parameters.AddWithValue("@desc", cName)
         sdaCategory = New SQLiteDataAdapter(cmdFraming)
       End If
       sdaCategory.Fill(CategoriesData)
@@ -2103,8 +2103,8 @@ Public Class RevitUtil
         ' the first grid seen for each id is kept.
         Integer.TryParse(pValue.AsString(), bGrid)
         If bGrid > -1 Then 'Because the user wants only one grid to map
-          If (map.ContainsKey(CInt(bGrid)).Equals(False)) Then
-            map.Add(CInt(bGrid), CType(element, Grid))
+          If (map.ContainsKey(bGrid).Equals(False)) Then
+            map.Add(bGrid, CType(element, Grid))
           End If
         End If
       End If
@@ -2128,8 +2128,8 @@ Public Class RevitUtil
         If Not pValue.AsString() Is Nothing Then
           Integer.TryParse(pValue.AsString(), bGrid)
           If bGrid > -1 Then 'Because the user wants only one grid to map
-            If (map.ContainsKey(CInt(bGrid)).Equals(False)) Then
-              map.Add(CInt(bGrid), CType(element, Level))
+            If (map.ContainsKey(bGrid).Equals(False)) Then
+              map.Add(bGrid, CType(element, Level))
             End If
           End If
         End If
@@ -2465,7 +2465,7 @@ Public Class RevitUtil
         End If
         strsecdes.Replace("%", " ")
         RealSecdes = GetRealDesc(strsecdes)
-        Dim Usage As GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(ELOrMe, CInt(imin), strVer, strInc, bMemberType)
+        Dim Usage As GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(ELOrMe, imin, strVer, strInc, bMemberType)
         If (Usage.Equals(GsaComUtil.SectionUsage.ASFraming) OrElse Usage.Equals(GsaComUtil.SectionUsage.ASColumn)) Then
           Dim insname As String = m_gsaObj.SectionToRevitFamily(strsecdes, Usage, strActualTypeName, bDuplicate, bFound)
           ' With bDuplicate False, the family and type fields are left blank as " @ ". Only when
@@ -2875,7 +2875,7 @@ Public Class RevitUtil
     Cursor.Current = Cursors.WaitCursor
     Try
       If (csvFile.ShowDialog() = DialogResult.OK) Then
-        Using writer As New CsvFileWriter(csvFile.FileName.ToString())
+        Using writer As New CsvFileWriter(csvFile.FileName)
 
           Dim firstRow As CsvRow = New CsvRow()
           firstRow.Add("GSA_Section_Description")
@@ -3024,7 +3024,7 @@ Public Class RevitUtil
                   ' and is matched against the header indexes.
                   If iIndexDesc.Equals(iSourceFileRowCounter) Then
                     bSecDescIsthere = True
-                    Sec_Desc = data.ToString()
+                    Sec_Desc = data
                     If listDuplicate.Contains(Sec_Desc) Then
                       If listPrev.Contains(Sec_Desc).Equals(False) Then
                         listPrev.Add(Sec_Desc)
@@ -3040,11 +3040,11 @@ Public Class RevitUtil
 
                   If iIndexFamily.Equals(iSourceFileRowCounter) Then
                     bRevFamilyTypeIsaThere = True
-                    Revit_Family_Type = data.ToString()
+                    Revit_Family_Type = data
                   End If
                   If (iIndexRevFamilyT.Equals(iSourceFileRowCounter)) Then
                     bRevFamilyIsthere = True
-                    Revit_Family = data.ToString()
+                    Revit_Family = data
                   End If
                   iSourceFileRowCounter = iSourceFileRowCounter + 1
                   ' Once all three fields of a row are seen, each later non-empty cell repeats
