@@ -2097,14 +2097,14 @@ Public Class RevitUtil
       End If
       pValue = element.Parameter(RevitUtil.GetUIDFromParameter(RevitUtil.GSAParameter.GSA_Grid_Line))
       If Not (pValue Is Nothing) AndAlso Not (pValue.AsString() Is Nothing) Then
-        Dim bGrid As Integer = -1
-        ' Integer.TryParse sets bGrid to 0 when the text is not a number, so a non-numeric value
+        Dim iGrid As Integer = -1
+        ' Integer.TryParse sets iGrid to 0 when the text is not a number, so a non-numeric value
         ' maps to key 0 instead of being skipped. Only negative numbers are dropped, and only
         ' the first grid seen for each id is kept.
-        Integer.TryParse(pValue.AsString(), bGrid)
-        If bGrid > -1 Then 'Because the user wants only one grid to map
-          If (map.ContainsKey(bGrid).Equals(False)) Then
-            map.Add(bGrid, CType(element, Grid))
+        Integer.TryParse(pValue.AsString(), iGrid)
+        If iGrid > -1 Then 'Because the user wants only one grid to map
+          If (map.ContainsKey(iGrid).Equals(False)) Then
+            map.Add(iGrid, CType(element, Grid))
           End If
         End If
       End If
@@ -2124,12 +2124,12 @@ Public Class RevitUtil
       End If
       pValue = element.Parameter(RevitUtil.GetUIDFromParameter(RevitUtil.GSAParameter.GSA_Grid_Plane))
       If Not (pValue Is Nothing) Then
-        Dim bGrid As Integer = -1
+        Dim iGrid As Integer = -1
         If Not pValue.AsString() Is Nothing Then
-          Integer.TryParse(pValue.AsString(), bGrid)
-          If bGrid > -1 Then 'Because the user wants only one grid to map
-            If (map.ContainsKey(bGrid).Equals(False)) Then
-              map.Add(bGrid, CType(element, Level))
+          Integer.TryParse(pValue.AsString(), iGrid)
+          If iGrid > -1 Then 'Because the user wants only one grid to map
+            If (map.ContainsKey(iGrid).Equals(False)) Then
+              map.Add(iGrid, CType(element, Level))
             End If
           End If
         End If
