@@ -1004,9 +1004,7 @@ Public Class RevitUtil
     If map.ContainsKey(elevation) Then
       Dim IdString As String
       IdString = map.Item(elevation)
-      Dim oLevel As Level
-      oLevel = CType(revitObj.GetElement(IdString), Level)
-      Return oLevel
+      Return CType(revitObj.GetElement(IdString), Level)
     End If
 
     ' Elevations below the lowest level use the lowest level.
@@ -1042,11 +1040,9 @@ Public Class RevitUtil
     Next
     iKey = iKey - 1
 
-    Dim oLevel1 As Level
     Dim IdString1 As String
     IdString1 = map.Values.Item(iKey)
-    oLevel1 = CType(revitObj.GetElement(IdString1), Level)
-    Return oLevel1
+    Return CType(revitObj.GetElement(IdString1), Level)
   End Function
 
   ''' <summary>
