@@ -1554,15 +1554,15 @@ Public Class RevitUtil
           beamLvl.[Set](oLevel.Id())
         End If
 
-        Dim braceStartOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION)
+        Dim beamStartOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION)
 
-        Dim braceEndOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION)
+        Dim beamEndOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION)
 
-        If Not braceStartOffset Is Nothing Then
-          braceStartOffset.[Set](pStart.Z - oLevel.Elevation)
+        If Not beamStartOffset Is Nothing Then
+          beamStartOffset.[Set](pStart.Z - oLevel.Elevation)
         End If
-        If Not braceEndOffset Is Nothing Then
-          braceEndOffset.[Set](pEnd.Z - oLevel.Elevation)
+        If Not beamEndOffset Is Nothing Then
+          beamEndOffset.[Set](pEnd.Z - oLevel.Elevation)
         End If
       End If
       Dim beamAng As Parameter = newCol.Parameter((BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE))
