@@ -1508,7 +1508,7 @@ Public Class RevitUtil
     End If
 
 
-    Dim newCol As FamilyInstance = Nothing
+    Dim newFraming As FamilyInstance = Nothing
     ' Line.CreateBound and Arc.Create throw for coincident points, and nothing in this method
     ' catches that.
     If bCurve Then
@@ -1516,23 +1516,23 @@ Public Class RevitUtil
     Else
       curve = Line.CreateBound(pStart, pEnd)
     End If
-    newCol = m_revitObj.ActiveUIDocument.Document.Create.NewFamilyInstance(curve, symbol, oLevel, type)
+    newFraming = m_revitObj.ActiveUIDocument.Document.Create.NewFamilyInstance(curve, symbol, oLevel, type)
 
-    If (Not (newCol) Is Nothing) Then
+    If (Not (newFraming) Is Nothing) Then
       ' A brace is attached at its start to the start level and at its end to the end level,
       ' each elevation measured from its own level. Example: a start level at 3.0 with pStart.Z
       ' 3.5 gives 0.5.
-      If newCol.StructuralType = StructuralType.Brace Then
-        Dim beamLvl1 As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_START_LEVEL_REFERENCE)
+      If newFraming.StructuralType = StructuralType.Brace Then
+        Dim beamLvl1 As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_START_LEVEL_REFERENCE)
         If (Not (beamLvl1) Is Nothing) Then
           If Not beamLvl1.IsReadOnly Then
             beamLvl1.[Set](oLevel.Id())
           End If
         End If
-        Dim beamLocation As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_START_VALUE_ELEVATION)
-        Dim beamEnd As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_END_VALUE_ELEVATION)
+        Dim beamLocation As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_START_VALUE_ELEVATION)
+        Dim beamEnd As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_END_VALUE_ELEVATION)
 
-        Dim beamLvl As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_END_LEVEL_REFERENCE)
+        Dim beamLvl As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_ATTACHMENT_END_LEVEL_REFERENCE)
         If (Not (beamLvl) Is Nothing) Then
           If Not beamLvl.IsReadOnly Then
             beamLvl.[Set](olevelEnd.Id())
@@ -1549,14 +1549,14 @@ Public Class RevitUtil
       ' A beam keeps a single reference level, so both end elevations are measured from the
       ' start level.
       If StructuralType.Beam = type Then
-        Dim beamLvl As Parameter = newCol.Parameter(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM)
+        Dim beamLvl As Parameter = newFraming.Parameter(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM)
         If (Not (beamLvl) Is Nothing) AndAlso Not beamLvl.IsReadOnly Then
           beamLvl.[Set](oLevel.Id())
         End If
 
-        Dim beamStartOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION)
+        Dim beamStartOffset As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION)
 
-        Dim beamEndOffset As Parameter = newCol.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION)
+        Dim beamEndOffset As Parameter = newFraming.Parameter(BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION)
 
         If Not beamStartOffset Is Nothing Then
           beamStartOffset.[Set](pStart.Z - oLevel.Elevation)
@@ -1565,7 +1565,7 @@ Public Class RevitUtil
           beamEndOffset.[Set](pEnd.Z - oLevel.Elevation)
         End If
       End If
-      Dim beamAng As Parameter = newCol.Parameter((BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE))
+      Dim beamAng As Parameter = newFraming.Parameter((BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE))
       If Not beamAng Is Nothing Then
         ' The bend angle is left unchanged for members whose ends are within 0.01 ft in plan.
         If Not IsVertical(pStart, pEnd) Then
@@ -1576,11 +1576,11 @@ Public Class RevitUtil
       ' Analytical offsets are applied only to beams, not braces.
       If StructuralType.Beam = type Then
         If Not bNoOffset Then
-          UpdateImpotrOffSet(newCol, pStartOffset, pEndOffset)
+          UpdateImpotrOffSet(newFraming, pStartOffset, pEndOffset)
         End If
       End If
     End If
-    Return newCol
+    Return newFraming
 
   End Function
 
