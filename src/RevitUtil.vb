@@ -1864,35 +1864,35 @@ Public Class RevitUtil
 
       Dim inst As InstanceBinding
       Dim cat1 As Category = Nothing
-      Dim doMaterialDefinitionInFile As DefinitionFile = AccessOrCreateExternalSharedParameterFile(m_revitObj, False)
-      If doMaterialDefinitionInFile Is Nothing Then
+      Dim doDefinitionInFile As DefinitionFile = AccessOrCreateExternalSharedParameterFile(m_revitObj, False)
+      If doDefinitionInFile Is Nothing Then
         Return False
       End If
-      Dim doMaterialGroupInFile As DefinitionGroups
+      Dim doGroupInFile As DefinitionGroups
 
-      doMaterialGroupInFile = doMaterialDefinitionInFile.Groups()
-      Dim doMaterialGroupInGroups As DefinitionGroup = Nothing
-      Dim defMatInGroup As Definition = Nothing
+      doGroupInFile = doDefinitionInFile.Groups()
+      Dim doGroupInGroups As DefinitionGroup = Nothing
+      Dim defInGroup As Definition = Nothing
       ' The group is created when missing and then looked up again, since the result of Create
       ' is not kept.
-      doMaterialGroupInGroups = doMaterialGroupInFile.Item(DefGroupName)
-      If doMaterialGroupInGroups Is Nothing Then
-        doMaterialGroupInFile.Create(DefGroupName)
-        doMaterialGroupInGroups = doMaterialGroupInFile.Item(DefGroupName)
+      doGroupInGroups = doGroupInFile.Item(DefGroupName)
+      If doGroupInGroups Is Nothing Then
+        doGroupInFile.Create(DefGroupName)
+        doGroupInGroups = doGroupInFile.Item(DefGroupName)
       End If
       ' Definitions are found by name within the group. Framing and column parameters share
       ' names and stay apart only because they live in different groups.
-      defMatInGroup = doMaterialGroupInGroups.Definitions.Item(ParametereName)
+      defInGroup = doGroupInGroups.Definitions.Item(ParametereName)
       ' Visible, GUID and UserModifiable take effect only when the definition is first written
       ' to the file. An existing definition of that name is reused as it is.
-      If defMatInGroup Is Nothing Then
+      If defInGroup Is Nothing Then
         Dim m_paramOptions As ExternalDefinitonCreationOptions
         m_paramOptions = New ExternalDefinitonCreationOptions(ParametereName, ParameterType.Text)
         m_paramOptions.Visible = Visible
         m_paramOptions.GUID = strGuid
         m_paramOptions.UserModifiable = Enable
-        doMaterialGroupInGroups.Definitions.Create(m_paramOptions)
-        defMatInGroup = doMaterialGroupInGroups.Definitions.Item(ParametereName)
+        doGroupInGroups.Definitions.Create(m_paramOptions)
+        defInGroup = doGroupInGroups.Definitions.Item(ParametereName)
       End If
 
       categorySet = m_revitObj.Application.Create.NewCategorySet()
@@ -1903,7 +1903,7 @@ Public Class RevitUtil
 
       Dim b As Boolean
       ' Inserting a binding changes the document, so a transaction must be open.
-      b = m_revitObj.ActiveUIDocument.Document.ParameterBindings.Insert(defMatInGroup, inst)
+      b = m_revitObj.ActiveUIDocument.Document.ParameterBindings.Insert(defInGroup, inst)
       Return True
     End If
     Return False
