@@ -1307,7 +1307,7 @@ Partial Public Class ExportToGsaLogForm
 		Dim IEnumListFamComp_Arc As IList(Of IList(Of XYZ))
 
 		Dim bNoLocationPoint As Boolean
-		Dim bIsCurvedElement, bIsVertical As Boolean, bIsArc As Boolean
+		Dim bIsCurvedElement, bTranRel As Boolean, bProjectPlanHandle As Boolean
 		Dim orientationAngle As Double
 		Dim point_1(2), point_2(2) As Double
 		Dim xyzStartPoint As XYZ, xyzEndPoint As XYZ
@@ -1319,8 +1319,8 @@ Partial Public Class ExportToGsaLogForm
 		Dim strMemDescription As String = ""
 
 		bIsCurvedElement = False
-		bIsVertical = False
-		bIsArc = False
+		bTranRel = False
+		bProjectPlanHandle = False
 
 		IEnumListFamComp = Nothing
 		ICollCurvedListFamComp = Nothing
@@ -1358,7 +1358,7 @@ Partial Public Class ExportToGsaLogForm
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
 			' Any translation release sets this flag, which is passed as bTranRel and lists
 			' the member numbers in m_sBadTransRls.
-			bIsVertical = True
+			bTranRel = True
 			strStartREnd = strStartREnd & "P"
 		Else
 			strStartREnd = strStartREnd & "F"
@@ -1366,7 +1366,7 @@ Partial Public Class ExportToGsaLogForm
 
 		parBeam = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Y)
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
-			bIsVertical = True
+			bTranRel = True
 			strStartREnd = strStartREnd & "P"
 		Else
 			strStartREnd = strStartREnd & "F"
@@ -1374,7 +1374,7 @@ Partial Public Class ExportToGsaLogForm
 
 		parBeam = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Z)
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
-			bIsVertical = True
+			bTranRel = True
 			strStartREnd = strStartREnd & "P"
 		Else
 			strStartREnd = strStartREnd & "F"
@@ -1404,7 +1404,7 @@ Partial Public Class ExportToGsaLogForm
 		'End Release
 		parBeam = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION)
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
-			bIsVertical = True
+			bTranRel = True
 			strEndREnd = strEndREnd & "P"
 		Else
 			strEndREnd = strEndREnd & "F"
@@ -1412,7 +1412,7 @@ Partial Public Class ExportToGsaLogForm
 
 		parBeam = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Y)
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
-			bIsVertical = True
+			bTranRel = True
 			strEndREnd = strEndREnd & "P"
 		Else
 			strEndREnd = strEndREnd & "F"
@@ -1420,7 +1420,7 @@ Partial Public Class ExportToGsaLogForm
 
 		parBeam = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Z)
 		If (Not parBeam Is Nothing) AndAlso parBeam.AsInteger() <> 0 Then
-			bIsVertical = True
+			bTranRel = True
 			strEndREnd = strEndREnd & "P"
 		Else
 			strEndREnd = strEndREnd & "F"
@@ -1494,7 +1494,7 @@ Partial Public Class ExportToGsaLogForm
 				strParam = ""
 				For Each listOfPoints In ICollCurvedListFamComp
 					If (RevitUtil.CheckMinPoint(listOfPoints, False)) Then
-						ExportElement_1D(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bIsVertical, bIsArc, GsaComUtil.MembType.Beam, mat)
+						ExportElement_1D(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bTranRel, bProjectPlanHandle, GsaComUtil.MembType.Beam, mat)
 					End If
 				Next
 				RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
@@ -1504,7 +1504,7 @@ Partial Public Class ExportToGsaLogForm
 				strParam = ""
 				For Each listOfPoints In IEnumListFamComp
 					If (RevitUtil.CheckMinPoint(listOfPoints, False)) Then
-						ExportElement_1D(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bIsVertical, bIsArc, GsaComUtil.MembType.Beam, mat)
+						ExportElement_1D(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bTranRel, bProjectPlanHandle, GsaComUtil.MembType.Beam, mat)
 					End If
 				Next
 				RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
@@ -1514,7 +1514,7 @@ Partial Public Class ExportToGsaLogForm
 				strParam = ""
 				For Each listOfPoints In IEnumListFamComp_Arc
 					If (RevitUtil.CheckMinPoint(listOfPoints, True)) Then
-						ExportElement_1D_Arc(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bIsVertical, bIsArc, GsaComUtil.MembType.Arc, mat)
+						ExportElement_1D_Arc(familyComponent, listOfPoints, iSection, sElemestUId, strMemDescription, orientationAngle, strStartREnd, strEndREnd, point_1, point_2, bTranRel, bProjectPlanHandle, GsaComUtil.MembType.Arc, mat)
 					End If
 				Next
 				RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
@@ -1541,8 +1541,8 @@ Partial Public Class ExportToGsaLogForm
 			'bCheckOnTopOfGlobalZ is set true if the first cross section is on top of first
 			'bCheckOnBottomofGlobalZ is when last cross section is on top of second
 			Dim bCheckOnTopOfGlobalZ As Boolean, bCheckOnBottomofGlobalZ As Boolean
-			'bCurvedElement is set true when a translation release is found
-			Dim bCurvedElement As Boolean
+			'bTranRel is set true when a translation release is found
+			Dim bTranRel As Boolean
 			' This is filled through the sixth argument of GetPhysicalCoor, the same position
 			' as the beam's curved list; listOfImportantPoint and ICollCollListOfPoints_Arc
 			' match the beam's straight and arc lists.
@@ -1567,7 +1567,7 @@ Partial Public Class ExportToGsaLogForm
 			sLevelName = "??"
 			bCheckOnTopOfGlobalZ = False
 			bCheckOnBottomofGlobalZ = False
-			bCurvedElement = False
+			bTranRel = False
 			ienumCollectionOfPoints = Nothing
 			ICollCollListOfPoints_Arc = Nothing
 			orientationAngle = 0.0
@@ -1646,7 +1646,7 @@ Partial Public Class ExportToGsaLogForm
 			' These use the same P/F codes as beams, and any translation release lists the
 			' column in m_sBadTransRls.
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
@@ -1654,7 +1654,7 @@ Partial Public Class ExportToGsaLogForm
 
 			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Y)
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
@@ -1662,7 +1662,7 @@ Partial Public Class ExportToGsaLogForm
 
 			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Z)
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
@@ -1691,7 +1691,7 @@ Partial Public Class ExportToGsaLogForm
 
 			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION)
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
@@ -1699,7 +1699,7 @@ Partial Public Class ExportToGsaLogForm
 
 			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Y)
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
@@ -1707,7 +1707,7 @@ Partial Public Class ExportToGsaLogForm
 
 			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Z)
 			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bCurvedElement = True
+				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
@@ -1769,7 +1769,7 @@ Partial Public Class ExportToGsaLogForm
 					strParam = ""
 					For Each listOfPoints In ienumCollectionOfPoints
 						If (RevitUtil.CheckMinPoint(listOfPoints, False)) Then
-							ExportElement_1D(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bCurvedElement, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
+							ExportElement_1D(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bTranRel, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
 						End If
 					Next
 					RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
@@ -1779,7 +1779,7 @@ Partial Public Class ExportToGsaLogForm
 					strParam = ""
 					For Each listOfPoints In listOfImportantPoint
 						If (RevitUtil.CheckMinPoint(listOfPoints, False)) Then
-							ExportElement_1D(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bCurvedElement, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
+							ExportElement_1D(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bTranRel, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
 						End If
 					Next
 					RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
@@ -1789,7 +1789,7 @@ Partial Public Class ExportToGsaLogForm
 					strParam = ""
 					For Each listOfPoints In ICollCollListOfPoints_Arc
 						If (RevitUtil.CheckMinPoint(listOfPoints, True)) Then
-							ExportElement_1D_Arc(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bCurvedElement, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
+							ExportElement_1D_Arc(familyComponent, listOfPoints, iSection, sComKey, strMemDescription, orientationAngle, bStartRel, bEndRel, point_1, point_2, bTranRel, bCheckOnTopOfGlobalZ, GsaComUtil.MembType.Column_1D, mat)
 						End If
 					Next
 					RevitUtil.SetGSAIDToMemberAndElement(familyComponent, strParam.Trim(), True)
