@@ -1857,13 +1857,13 @@ Partial Public Class ExportToGsaLogForm
 	Private Sub ExportFloor_WallToGsa(ByRef e As HostObject)
 
 		Dim myCurveList As IList(Of Curve) = Nothing
-		Dim sectionProperty As Integer
+		Dim iGrid As Integer
 
 		Dim listGsaPt As ArrayList
 		Dim listLn As ArrayList
 		'
 		Dim sId As String = ""
-		sectionProperty = 0
+		iGrid = 0
 		Dim symProp2d As Symbol2dProp
 
 
@@ -1898,21 +1898,21 @@ Partial Public Class ExportToGsaLogForm
 
 				Dim ele_line As Line = DirectCast(model_curve, Line)
 
-				' sectionProperty is 0 and is passed as the grid argument, so every node of
+				' iGrid is 0 and is passed as the grid argument, so every node of
 				' the outline is set as a grid node of grid 0.
-				nLine = ExportLineToGsa(ele_line, sectionProperty)
+				nLine = ExportLineToGsa(ele_line, iGrid)
 
 			ElseIf TypeOf model_curve Is Arc Then
 
 				Dim ele_arc As Arc = DirectCast(model_curve, Arc)
 
-				nLine = ExportArcToGsa(ele_arc, sectionProperty)
+				nLine = ExportArcToGsa(ele_arc, iGrid)
 
 			Else
 
 				' Other curves add their own segment lines to listLn directly. A curve shorter
 				' than one segment adds none.
-				ExportCurveToGsa(model_curve, sectionProperty, listLn)
+				ExportCurveToGsa(model_curve, iGrid, listLn)
 
 			End If
 
