@@ -3436,8 +3436,8 @@ Partial Public Class ExportToGsaLogForm
 		Dim gsaYoungModulus, gsaPoisson, gsaShearModulus, gsaDensity As Double
 		Dim gsaThermalCoeff, gsaStrengthFy, gsaStrengthFc, gsaDampingRatio As Double
 
-		Dim sMaterialName As String, sMatId As String
-		Dim sMatName As String, sMatSid As String
+		Dim sMatUid As String, sRevitMatName As String
+		Dim sMatName As String, sMatType As String
 
 		' Stress,accel - (N, m, kg, s, Celcius,N/m^2,m/s^2)
 		strGsaUnit(0) = "UNIT_DATA,FORCE,N"
@@ -3458,21 +3458,21 @@ Partial Public Class ExportToGsaLogForm
 		For i = 0 To m_listMaterials.Count - 1
 			ProgressBar_elem.PerformStep()
 
-			sMaterialName = m_listMaterials.Values.Item(i)
+			sMatUid = m_listMaterials.Values.Item(i)
 
-			If (String.IsNullOrEmpty(sMaterialName)) Then
+			If (String.IsNullOrEmpty(sMatUid)) Then
 				Continue For
 			End If
 
 			' The stored value is resolved as a Revit UniqueId through GetElement.
-			revitMat = CType(m_dataBuffer.m_revitObj.ActiveUIDocument.Document.GetElement(sMaterialName), Material)
+			revitMat = CType(m_dataBuffer.m_revitObj.ActiveUIDocument.Document.GetElement(sMatUid), Material)
 			If (revitMat Is Nothing) Then
 				Continue For
 			End If
 			nMat = m_listMaterials.Keys.Item(i)
-			sMatId = revitMat.Name
-			sMatName = sMatId
-			sMatSid = "MT_UNDEF"
+			sRevitMatName = revitMat.Name
+			sMatName = sRevitMatName
+			sMatType = "MT_UNDEF"
 
 			materialYoungModulus = 0.0
 			materialPoisson = 0.0
@@ -3517,11 +3517,11 @@ Partial Public Class ExportToGsaLogForm
 							' its compression strength for both.
 							materialStrengthFy = SAsset.MinimumYieldStress
 							materialStrengthFc = SAsset.MinimumTensileStrength
-							sMatSid = "MT_STEEL"
+							sMatType = "MT_STEEL"
 						ElseIf sac = Autodesk.Revit.DB.StructuralAssetClass.Concrete Then
 							materialStrengthFy = SAsset.ConcreteCompression
 							materialStrengthFc = SAsset.ConcreteCompression
-							sMatSid = "MT_CONCRETE"
+							sMatType = "MT_CONCRETE"
 						End If
 						bExport = True
 					Else
@@ -3543,7 +3543,7 @@ Partial Public Class ExportToGsaLogForm
 
 					' Values are compared to 0.0001. Strengths are not compared, so a strength
 					' change alone does not update the material.
-					If sMatSid <> strDn _
+					If sMatType <> strDn _
 					Or Not Utils.IsApproxEqual(materialYoungModulus, gsaYoungModulus, 0.0001) _
 					Or Not Utils.IsApproxEqual(materialPoisson, gsaPoisson, 0.0001) _
 					Or Not Utils.IsApproxEqual(materialDensity, gsaDensity, 0.0001) _
@@ -3557,12 +3557,12 @@ Partial Public Class ExportToGsaLogForm
 					End If
 				End If
 				If (bExport) Then
-					nMat = m_gsaObj.SetMaterial(nMat, sMatName, sMaterialName, sMatSid, materialYoungModulus, materialPoisson, materialShearModulus, materialDensity, materialThermalCoeff, materialStrengthFy, materialStrengthFc, materialMinYieldStrength, materialMinTensileStrength, materialDampingRatio)
-					Me.AppendRtf("'" + sMatId + "' - " + sMsg + " GSA material " & (nMat.ToString() & "\par"))
+					nMat = m_gsaObj.SetMaterial(nMat, sMatName, sMatUid, sMatType, materialYoungModulus, materialPoisson, materialShearModulus, materialDensity, materialThermalCoeff, materialStrengthFy, materialStrengthFc, materialMinYieldStrength, materialMinTensileStrength, materialDampingRatio)
+					Me.AppendRtf("'" + sRevitMatName + "' - " + sMsg + " GSA material " & (nMat.ToString() & "\par"))
 				End If
 
 			Else
-				Me.AppendRtf("\cf6 '" & sMatId & "' not translated\cf0 \par")
+				Me.AppendRtf("\cf6 '" & sRevitMatName & "' not translated\cf0 \par")
 			End If
 		Next
 
