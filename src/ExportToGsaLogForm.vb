@@ -894,10 +894,7 @@ Partial Public Class ExportToGsaLogForm
 	''' <returns>GSA Object ID</returns>
 	''' <remarks></remarks>
 	Private Function SectionNum(symsec As SymbolSection) As Integer
-		Dim key As Integer
-
-		key = symsec.GsaSecNum
-		Return key
+		Return symsec.GsaSecNum
 	End Function
 
 	''' <summary>
@@ -1874,16 +1871,14 @@ Partial Public Class ExportToGsaLogForm
 
 			' Elements without an analytical model export nothing.
 			If Not TypeOf aModel Is AnalyticalModel Then Return
-			Dim rawModel As AnalyticalModel = aModel
-			myCurveList = rawModel.GetCurves(AnalyticalCurveType.ActiveCurves)
+			myCurveList = aModel.GetCurves(AnalyticalCurveType.ActiveCurves)
 		ElseIf TypeOf e Is Wall Then
 			Dim fcomp As Wall = DirectCast(e, Wall)
 			Dim aModel As AnalyticalModel = fcomp.GetAnalyticalModel()
 			sId = fcomp.WallType.UniqueId
 
 			If Not TypeOf aModel Is AnalyticalModel Then Return
-			Dim rawModel As AnalyticalModel = aModel
-			myCurveList = rawModel.GetCurves(AnalyticalCurveType.ActiveCurves)
+			myCurveList = aModel.GetCurves(AnalyticalCurveType.ActiveCurves)
 		End If
 
 
@@ -2052,8 +2047,7 @@ Partial Public Class ExportToGsaLogForm
 
 	Private Function LineContainNode(ByRef lines As List(Of String), ByRef lineNumber As Integer, ByRef Node As String) As Boolean
 		For Each iString As String In lines
-			Dim str As String = iString
-			Dim arrString As String() = str.Split(New Char() {"+"c})
+			Dim arrString As String() = iString.Split(New Char() {"+"c})
 
 			Dim startNode As String = arrString(1)
 			Dim endNode As String = arrString(2)
@@ -2070,8 +2064,7 @@ Partial Public Class ExportToGsaLogForm
 
 	Private Function GetLineString(ByRef lines As List(Of String), ByRef lineNumber As Integer) As String
 		For Each iString As String In lines
-			Dim str As String = iString
-			Dim arrString As String() = str.Split(New Char() {"+"c})
+			Dim arrString As String() = iString.Split(New Char() {"+"c})
 
 			Dim startNode As String = arrString(1)
 			Dim endNode As String = arrString(2)
@@ -2090,8 +2083,7 @@ Partial Public Class ExportToGsaLogForm
 	''' </summary>
 	Private Function FindNode(ByRef lineList As List(Of String), ByRef strNode As String, ByRef strLineOut As String) As Boolean
 		For Each iString As String In lineList
-			Dim str As String = iString
-			Dim arrString As String() = str.Split(New Char() {"+"c})
+			Dim arrString As String() = iString.Split(New Char() {"+"c})
 			If arrString(0).Equals(strLineOut) Then
 				Continue For
 			End If
