@@ -149,7 +149,7 @@ RemoveExtraRawF:
             ' After a removal the index is not advanced, because the next row has shifted into
             ' this slot. Example: rows X, "", Y, placeholder give rCount 4; row 1 is removed,
             ' rCount becomes 3, and Y is then checked at index 1.
-            grdFraming.Rows.RemoveAt(CInt([iF]))
+            grdFraming.Rows.RemoveAt([iF])
             rCountF = rCountF - 1
             Continue While
 
@@ -191,7 +191,7 @@ NorVaribleF:        [iF] = [iF] + 1
             GoTo NorVarible
 
 RemoveExtraRaw:
-            grdColumn.Rows.RemoveAt(CInt(i))
+            grdColumn.Rows.RemoveAt(i)
             rCount = rCount - 1
             Continue While
 
@@ -722,8 +722,6 @@ NorVarible:       i = i + 1
     ''' </summary>
     Private Sub bw_DoWorkFraming(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
 
-        Dim bw1 As System.ComponentModel.BackgroundWorker = _
-CType(sender, System.ComponentModel.BackgroundWorker)
         bImportOk = True
         If bw.CancellationPending Then
             e.Cancel = True
@@ -760,8 +758,6 @@ CType(sender, System.ComponentModel.BackgroundWorker)
     End Sub
 
     Private Sub bw_DoWorkColumn(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Dim bw1 As System.ComponentModel.BackgroundWorker = _
-    CType(sender, System.ComponentModel.BackgroundWorker)
         bImportOk = True
         If bw.CancellationPending Then
             e.Cancel = True
