@@ -17,8 +17,8 @@ Public Class ExportToGsaForm
 
         ' The two shared-parameter mapping choices are offered only when the GSA shared parameter
         ' exists in the Revit model.
-        Dim id As Boolean = (RevitUtil.IsGSASharedParameterExist(dataBuffer.m_revitObj))
-        If Not id Then
+        Dim bExist As Boolean = (RevitUtil.IsGSASharedParameterExist(dataBuffer.m_revitObj))
+        If Not bExist Then
             rbDescParameter.Enabled = False
             rbNameParameter.Enabled = False
         Else
