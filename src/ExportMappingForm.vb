@@ -139,8 +139,7 @@ Public Class ExportMappingForm
                         ' The description list is bound to the cell, and its first entry becomes
                         ' the selected value.
                         GsaDesComboBox.DataSource = sSectionDescriptionList
-                        Dim v As Object = sSectionDescriptionList(0)
-                        GsaDesComboBox.Value = v
+                        GsaDesComboBox.Value = sSectionDescriptionList(0)
                         ' Every usage other than column that reaches this point is shown as
                         ' framing.
                         If (section.Usage.Equals(Pellenex.Gsa.DotNetHelpers.GsaComUtil.SectionUsage.SectionUsage_Column)) Then
