@@ -74,7 +74,7 @@ Public Class ExportToGsa
             ' Priorities are taken in list order, and they are read whether or not the dialog was
             ' confirmed.
             For Each _Items As String In .lstExportOption.Items
-                m_Priority.Add(_Items.ToString())
+                m_Priority.Add(_Items)
             Next _Items
             m_bCreateSharedParameter = .ChkShared.Checked
         End With
