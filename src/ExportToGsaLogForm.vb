@@ -770,42 +770,42 @@ Partial Public Class ExportToGsaLogForm
 				If (RevitUtil.IsFraming(fi1) OrElse RevitUtil.IsColumn(fi1)) Then
 					Dim tUid = fi1.Symbol.UniqueId
 
-					Dim sectionId As New SymbolSection()
-					sectionId.GsaSecName = RevitUtil.FindGSASectionName(fi1)
-					sectionId.GsaDesc = RevitUtil.FindGSASectionDesc(fi1)
-					sectionId.GsaSecNum = nFirstSecRef
+					Dim newSec As New SymbolSection()
+					newSec.GsaSecName = RevitUtil.FindGSASectionName(fi1)
+					newSec.GsaDesc = RevitUtil.FindGSASectionDesc(fi1)
+					newSec.GsaSecNum = nFirstSecRef
 
-					sectionId.uid = RevitUtil.FormatMapKey(tUid)
+					newSec.uid = RevitUtil.FormatMapKey(tUid)
 					' RevitSymboluid always keeps the type UniqueId. ExportSectionsToGsa uses
 					' it to find the FamilySymbol even when the map key is a description or
 					' name.
-					sectionId.RevitSymboluid = RevitUtil.FormatMapKey(tUid)
+					newSec.RevitSymboluid = RevitUtil.FormatMapKey(tUid)
 
 					sKeyUsage = RevitUtil.KeyForMap(fi1)
 					' The description or name replaces the type UniqueId as the key only when
 					' the shared parameter is non-empty. The element export builds its key the
 					' same way through MapKeyValue.
-					If m_bDescMap AndAlso (Not String.IsNullOrEmpty(sectionId.GsaDesc)) Then
-						sectionId.uid = RevitUtil.FormatMapKey(sKeyUsage + sectionId.GsaDesc)
-						tUid = sectionId.uid
+					If m_bDescMap AndAlso (Not String.IsNullOrEmpty(newSec.GsaDesc)) Then
+						newSec.uid = RevitUtil.FormatMapKey(sKeyUsage + newSec.GsaDesc)
+						tUid = newSec.uid
 					End If
 
-					If (m_bNameMap AndAlso (Not String.IsNullOrEmpty(sectionId.GsaSecName))) Then
-						sectionId.uid = RevitUtil.FormatMapKey(sKeyUsage + sectionId.GsaSecName)
-						tUid = sectionId.uid
+					If (m_bNameMap AndAlso (Not String.IsNullOrEmpty(newSec.GsaSecName))) Then
+						newSec.uid = RevitUtil.FormatMapKey(sKeyUsage + newSec.GsaSecName)
+						tUid = newSec.uid
 					End If
 
 					Dim revitCat = fi1.Symbol.Category
 					If (RevitUtil.AreCategorySame(BuiltInCategory.OST_StructuralFraming, m_dataBuffer.m_revitObj, revitCat)) Then
-						sectionId.Usage = GsaComUtil.SectionUsage.Framing
+						newSec.Usage = GsaComUtil.SectionUsage.Framing
 					ElseIf (RevitUtil.AreCategorySame(BuiltInCategory.OST_StructuralColumns, m_dataBuffer.m_revitObj, revitCat)) Then
-						sectionId.Usage = GsaComUtil.SectionUsage.Columns
+						newSec.Usage = GsaComUtil.SectionUsage.Columns
 					End If
 
 					' If this throws, the section keeps no material id, so no material is
 					' queued and MaterialNum returns 0 for it.
 					Try
-						sectionId.RvtMatID = RevitUtil.MaterialId(fi1, m_dataBuffer.m_revitObj)
+						newSec.RvtMatID = RevitUtil.MaterialId(fi1, m_dataBuffer.m_revitObj)
 					Catch ex As Exception
 					End Try
 
@@ -818,33 +818,33 @@ Partial Public Class ExportToGsaLogForm
 						m_SymbolUidToSecNum.TryGetValue(tUid, nkey)
 
 						If (nkey <> -1) Then
-							Dim sectionId2 As SymbolSection = Nothing
-							m_SectionMap.TryGetValue(nkey, sectionId2)
-							If (sectionId2 IsNot Nothing) Then
-								If sectionId.GsaDesc Is Nothing Then
-									sectionId.GsaDesc = sectionId2.GsaDesc
+							Dim oldSec As SymbolSection = Nothing
+							m_SectionMap.TryGetValue(nkey, oldSec)
+							If (oldSec IsNot Nothing) Then
+								If newSec.GsaDesc Is Nothing Then
+									newSec.GsaDesc = oldSec.GsaDesc
 								End If
 
-								If sectionId.GsaSecName Is Nothing Then
-									sectionId.GsaSecName = sectionId2.GsaSecName
+								If newSec.GsaSecName Is Nothing Then
+									newSec.GsaSecName = oldSec.GsaSecName
 								End If
 							End If
 							' The record is replaced rather than merged, so RevitSymboluid,
 							' usage and material now come from the Revit type.
 							m_SectionMap.Remove(nkey)
-							sectionId.GsaSecNum = nkey
-							m_SectionMap.Item(nkey) = sectionId
+							newSec.GsaSecNum = nkey
+							m_SectionMap.Item(nkey) = newSec
 						End If
 					Else
 						' This is the first time this key is seen: it takes the next free
 						' section number and queues its material only once.
 						m_SymbolUidToSecNum.Item(tUid) = nFirstSecRef
-						m_SectionMap.Item(nFirstSecRef) = sectionId
+						m_SectionMap.Item(nFirstSecRef) = newSec
 
-						If (Not String.IsNullOrEmpty(sectionId.RvtMatID)) AndAlso (Not m_listMaterials.ContainsValue(sectionId.RvtMatID)) Then
+						If (Not String.IsNullOrEmpty(newSec.RvtMatID)) AndAlso (Not m_listMaterials.ContainsValue(newSec.RvtMatID)) Then
 
 							' Numbers for new materials also start above the file's highest.
-							m_listMaterials.Add(nFirstMat, sectionId.RvtMatID)
+							m_listMaterials.Add(nFirstMat, newSec.RvtMatID)
 							nFirstMat += 1
 						End If
 						nFirstSecRef += 1
