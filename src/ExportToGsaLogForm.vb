@@ -1549,11 +1549,11 @@ Partial Public Class ExportToGsaLogForm
 			'the values of point 1 and point 2 are important to calculate the Z vector in GSA
 			' point 1 and point 2 is the point of the offset of a given element
 			' The orientation angle is measure in degree
-			Dim dimensionProperty As Autodesk.Revit.DB.Parameter
+			Dim parColumn As Autodesk.Revit.DB.Parameter
 			Dim orientationAngle As Double
 			Dim point_1, point_2 As Double()
 			Dim xyzStartPoint, xyzEndPoint As XYZ
-			Dim parameter2dProperty As Autodesk.Revit.DB.Parameter
+			Dim parRelease As Autodesk.Revit.DB.Parameter
 			Dim mepOpt As Options
 			Dim lvl As Level
 			Dim strMemDescription As String = ""
@@ -1624,108 +1624,108 @@ Partial Public Class ExportToGsaLogForm
 			bCheckOnTopOfGlobalZ = True
 
 			' just check on z
-			dimensionProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_COLUMN_TOP_RELEASE_TRANSLATION_Z)
+			parColumn = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_COLUMN_TOP_RELEASE_TRANSLATION_Z)
 			' A Z translation release at the top or bottom clears the flag that is passed as
 			' bProjectPlanHandle, so the column's numbers are listed under the projection
 			' plane message.
-			If (Not dimensionProperty Is Nothing) AndAlso (dimensionProperty.AsElementId().IntegerValue <> -1) Then
+			If (Not parColumn Is Nothing) AndAlso (parColumn.AsElementId().IntegerValue <> -1) Then
 				bCheckOnTopOfGlobalZ = False
 			End If
 
 			' Bottom Release (just check on z)
-			dimensionProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_COLUMN_BOTTOM_RELEASE_TRANSLATION_Z)
-			If (Not dimensionProperty Is Nothing) AndAlso (dimensionProperty.AsElementId().IntegerValue <> -1) Then
+			parColumn = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_COLUMN_BOTTOM_RELEASE_TRANSLATION_Z)
+			If (Not parColumn Is Nothing) AndAlso (parColumn.AsElementId().IntegerValue <> -1) Then
 				bCheckOnTopOfGlobalZ = False
 			End If
 
 			' Actual Pinned/Fixed Flag Comes from Start Release Parameters
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION)
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION)
 			' These use the same P/F codes as beams, and any translation release lists the
 			' column in m_sBadTransRls.
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Y)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Y)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Z)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TRANSLATION_Z)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bTranRel = True
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION_Y)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION_Y)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION_Z)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_ROTATION_Z)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bStartRel = bStartRel & "P"
 			Else
 				bStartRel = bStartRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
-				bTranRel = True
-				bEndRel = bEndRel & "P"
-			Else
-				bEndRel = bEndRel & "F"
-			End If
-
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Y)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Z)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Y)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_TRANSLATION_Z)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
+				bTranRel = True
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION_Y)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
 			End If
 
-			parameter2dProperty = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION_Z)
-			If (Not parameter2dProperty Is Nothing) AndAlso (parameter2dProperty.AsInteger() <> 0) Then
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION_Y)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
+				bEndRel = bEndRel & "P"
+			Else
+				bEndRel = bEndRel & "F"
+			End If
+
+			parRelease = familyComponent.GetAnalyticalModel.Parameter(BuiltInParameter.STRUCTURAL_END_RELEASE_ROTATION_Z)
+			If (Not parRelease Is Nothing) AndAlso (parRelease.AsInteger() <> 0) Then
 				bEndRel = bEndRel & "P"
 			Else
 				bEndRel = bEndRel & "F"
@@ -1757,10 +1757,10 @@ Partial Public Class ExportToGsaLogForm
 							mat = GsaComUtil.MembMat.None
 					End Select
 				End If
-				dimensionProperty = familyComponent.Parameter(BuiltInParameter.STRUCTURAL_FRAME_MATERIAL_PARAM)
+				parColumn = familyComponent.Parameter(BuiltInParameter.STRUCTURAL_FRAME_MATERIAL_PARAM)
 
-				If dimensionProperty IsNot Nothing Then
-					strMemDescription = RevitUtil.ParameterValueString(dimensionProperty)
+				If parColumn IsNot Nothing Then
+					strMemDescription = RevitUtil.ParameterValueString(parColumn)
 				End If
 				If (ienumCollectionOfPoints.Count > 0) Then
 					strParam = ""
