@@ -2011,15 +2011,15 @@ Partial Public Class ExportToGsaLogForm
 
 
 				Dim smallArea As ArrayList = Nothing
-				Dim firstArea As ArrayList = Nothing
+				Dim otherArea As ArrayList = Nothing
 				For i As Integer = 0 To possibleArea.Count - 1
 
 					If i.Equals(0) Then
 						smallArea = TryCast(possibleArea(i), ArrayList)
 					Else
-						firstArea = TryCast(possibleArea(i), ArrayList)
-						If firstArea.Count < smallArea.Count Then
-							smallArea = firstArea
+						otherArea = TryCast(possibleArea(i), ArrayList)
+						If otherArea.Count < smallArea.Count Then
+							smallArea = otherArea
 						End If
 					End If
 				Next
