@@ -259,7 +259,7 @@ Public Class ImportFromGsaForm
             Me.ProgressBar_SectionMapping.PerformStep()
             Dim gsaSecNume As Integer = m_descMap.Keys(count)
             Dim symbSection As SymbolSection = m_descMap(gsaSecNume)
-            Dim secUsage As DotNetHelpers.GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(entity, gsaSecNume, Me.cbVer.GetItemText(Me.cbVer.SelectedItem), Me.cbInc.GetItemText(Me.cbInc.SelectedItem), CBool(Me.chkMemberType.Checked))
+            Dim secUsage As DotNetHelpers.GsaComUtil.SectionUsage = m_gsaObj.SectionUsageType(entity, gsaSecNume, Me.cbVer.GetItemText(Me.cbVer.SelectedItem), Me.cbInc.GetItemText(Me.cbInc.SelectedItem), Me.chkMemberType.Checked)
             symbSection.Usage = secUsage
             ' Unknown and brace usages are not loaded. Their symbol name becomes the usage name,
             ' and FinishButton_Click skips both.
