@@ -582,10 +582,10 @@ Public Class ImportFromGsaForm
             ' The mapping table edits are saved before sections are read. LoadSymbolsFromSections
             ' adds newly loaded symbols to the loaded lists, which is why it must run after
             ' ListLoadedSymbols and before PopulateGrid fills the drop-downs from those lists.
-            Dim updateDB As Boolean = UpdateMappingDB()
+            UpdateMappingDB()
 
             Me.ProgressBar_SectionMapping.Visible = True
-            Dim total As Integer = GetSectionDetails()
+            GetSectionDetails()
 
             Me.ListLoadedSymbols()
 
