@@ -445,12 +445,11 @@ Public Class ImportFromGsaLogForm
             newGridLine = CreateGridLine_Arc(x1, y1, dMajor, dMinor, dLen, m_revitObj, m_gsaObj)
         Else
             Dim x1, y1 As Double
-            ' The local names are swapped, but the call below passes them back in order.
             ' CreateGridLine_Line receives x and then y, each shifted by the origin in GSA
             ' length, because it scales both by m_cfLength.
-            y1 = x + Origin.X / m_gsaObj.m_cfLength
-            x1 = y + Origin.Y / m_gsaObj.m_cfLength
-            newGridLine = CreateGridLine_Line(y1, x1, dLen, dMajor, m_revitObj, m_gsaObj)
+            x1 = x + Origin.X / m_gsaObj.m_cfLength
+            y1 = y + Origin.Y / m_gsaObj.m_cfLength
+            newGridLine = CreateGridLine_Line(x1, y1, dLen, dMajor, m_revitObj, m_gsaObj)
         End If
 
         If (newGridLine IsNot Nothing) Then
