@@ -572,8 +572,8 @@ Public Class ImportFromGsaLogForm
         Dim pos As Integer = 1
         Dim mark As String = ""
         Dim iSec As Integer = 0
-        Dim cardinal As String = ""
-        Dim status As String = ""
+        Dim startRelease As String = ""
+        Dim endRelease As String = ""
         Dim refText As String = ""
         ' -1 means "no member type". Elem1d leaves these values unchanged, so the curve and
         ' explicit checks see -1 for elements.
@@ -582,9 +582,9 @@ Public Class ImportFromGsaLogForm
         Dim nodeList As New List(Of Integer)
         Dim thick As Double = 0.0
         If (m_sEnt = "MEMBER") Then
-            m_gsaObj.Member(iElem, name, pos, mark, nodeList, thick, iSec, angle, cardinal, status, start, endnd, GsaMemberType, GsaMemberMaterialType)
+            m_gsaObj.Member(iElem, name, pos, mark, nodeList, thick, iSec, angle, startRelease, endRelease, start, endnd, GsaMemberType, GsaMemberMaterialType)
         Else
-            m_gsaObj.Elem1d(iElem, pos, mark, nodeList, iSec, angle, cardinal, status, start, endnd, refText)
+            m_gsaObj.Elem1d(iElem, pos, mark, nodeList, iSec, angle, startRelease, endRelease, start, endnd, refText)
         End If
         If (m_gsaObj.IsCurve(GsaMemberType)) Then
             bIsCurve = True
@@ -773,9 +773,9 @@ Public Class ImportFromGsaLogForm
                 End If
 
                 If (vpt1.Z > vpt0.Z) Then
-                    ImportRelease(fi, cardinal, status)
+                    ImportRelease(fi, startRelease, endRelease)
                 Else
-                    ImportRelease(fi, status, cardinal)
+                    ImportRelease(fi, endRelease, startRelease)
                 End If
 
                 ' The ID is written under m_sEnt, which is "EL" for the children of an explicit
