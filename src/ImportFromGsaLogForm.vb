@@ -562,8 +562,8 @@ Public Class ImportFromGsaLogForm
                                 Optional iParentProp As Integer = -1)
 
         ' Get all the GSA Element data:
-        Dim start As Double() = {0, 0, 0}
-        Dim endnd As Double() = {0, 0, 0}
+        Dim startOffset As Double() = {0, 0, 0}
+        Dim endOffset As Double() = {0, 0, 0}
         Dim bIsCurve As Boolean = False
         Dim vecArray As Double()
         Dim name As String = ""
@@ -582,9 +582,9 @@ Public Class ImportFromGsaLogForm
         Dim nodeList As New List(Of Integer)
         Dim thick As Double = 0.0
         If (m_sEnt = "MEMBER") Then
-            m_gsaObj.Member(iElem, name, pos, mark, nodeList, thick, iSec, angle, startRelease, endRelease, start, endnd, GsaMemberType, GsaMemberMaterialType)
+            m_gsaObj.Member(iElem, name, pos, mark, nodeList, thick, iSec, angle, startRelease, endRelease, startOffset, endOffset, GsaMemberType, GsaMemberMaterialType)
         Else
-            m_gsaObj.Elem1d(iElem, pos, mark, nodeList, iSec, angle, startRelease, endRelease, start, endnd, refText)
+            m_gsaObj.Elem1d(iElem, pos, mark, nodeList, iSec, angle, startRelease, endRelease, startOffset, endOffset, refText)
         End If
         If (m_gsaObj.IsCurve(GsaMemberType)) Then
             bIsCurve = True
@@ -607,12 +607,12 @@ Public Class ImportFromGsaLogForm
         End If
 
         Try
-            m_gsaObj.ChangeUnits(start)
-            m_gsaObj.ChangeUnits(endnd)
+            m_gsaObj.ChangeUnits(startOffset)
+            m_gsaObj.ChangeUnits(endOffset)
 
             ' Create the Revit Beam/Column
-            Dim longDirFrFam As XYZ = New XYZ(start(0), start(1), start(2))
-            Dim longDirToFam As XYZ = New XYZ(endnd(0), endnd(1), endnd(2))
+            Dim pStartOffset As XYZ = New XYZ(startOffset(0), startOffset(1), startOffset(2))
+            Dim pEndOffset As XYZ = New XYZ(endOffset(0), endOffset(1), endOffset(2))
 
             Dim CurveXValue As Double = 0
             Dim CurveYValue As Double = 0
@@ -689,12 +689,12 @@ Public Class ImportFromGsaLogForm
                         fi = CreateFamilyInstance_Column(True, m_revitObj, fs, m_mapLevels, _
                                                          vpt0 + Origin, vpt1 + Origin, angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                         pStartOffset, pEndOffset, bIsCurve, vMidPt + Origin)
                     Else
                         fi = CreateFamilyInstance_Column(True, m_revitObj, fs, m_mapLevels, _
                                                          vpt1 + Origin, vpt0 + Origin, angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
+                                                         pEndOffset, pStartOffset, bIsCurve, vMidPt + Origin)
                     End If
                     ' Vertical columns are queued for RotateElement, which runs after the document
                     ' regenerates. If creation returned Nothing, fi.Id throws, and the outer Catch
@@ -708,14 +708,14 @@ Public Class ImportFromGsaLogForm
                                                          fs, m_mapLevels, _
                                                          vpt0 + Origin, vpt1 + Origin, angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                         pStartOffset, pEndOffset, bIsCurve, vMidPt + Origin)
 
                     Else
                         fi = CreateFamilyInstance_Column(m_gsaObj.IsVertical(iElem, -1), m_revitObj, _
                                                          fs, m_mapLevels, _
                                                          vpt1 + Origin, vpt0 + Origin, -angle, _
                                                          m_dataBuffer.m_bNoOffset, _
-                                                         longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
+                                                         pEndOffset, pStartOffset, bIsCurve, vMidPt + Origin)
                     End If
                 End If
 
@@ -741,10 +741,10 @@ Public Class ImportFromGsaLogForm
 
                 If (vpt1.Z > vpt0.Z) Then
                     fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt0 + Origin, vpt1 + Origin, angle, _
-                                                      m_dataBuffer.m_bNoOffset, longDirFrFam, longDirToFam, bIsCurve, vMidPt + Origin)
+                                                      m_dataBuffer.m_bNoOffset, pStartOffset, pEndOffset, bIsCurve, vMidPt + Origin)
                 Else
                     fi = CreateFamilyInstance_Framing(m_revitObj, fs, st, m_mapLevels, vpt1 + Origin, vpt0 + Origin, -angle, _
-                                                      m_dataBuffer.m_bNoOffset, longDirToFam, longDirFrFam, bIsCurve, vMidPt + Origin)
+                                                      m_dataBuffer.m_bNoOffset, pEndOffset, pStartOffset, bIsCurve, vMidPt + Origin)
                 End If
 
                 If (fi IsNot Nothing) Then
