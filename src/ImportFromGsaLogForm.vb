@@ -569,7 +569,7 @@ Public Class ImportFromGsaLogForm
         Dim name As String = ""
         Dim angle As Double = 0
 
-        Dim pos As Integer = 1
+        Dim iProp As Integer = 1
         Dim mark As String = ""
         Dim iSec As Integer = 0
         Dim startRelease As String = ""
@@ -582,17 +582,17 @@ Public Class ImportFromGsaLogForm
         Dim nodeList As New List(Of Integer)
         Dim thick As Double = 0.0
         If (m_sEnt = "MEMBER") Then
-            m_gsaObj.Member(iElem, name, pos, mark, nodeList, thick, iSec, angle, startRelease, endRelease, startOffset, endOffset, GsaMemberType, GsaMemberMaterialType)
+            m_gsaObj.Member(iElem, name, iProp, mark, nodeList, thick, iSec, angle, startRelease, endRelease, startOffset, endOffset, GsaMemberType, GsaMemberMaterialType)
         Else
-            m_gsaObj.Elem1d(iElem, pos, mark, nodeList, iSec, angle, startRelease, endRelease, startOffset, endOffset, refText)
+            m_gsaObj.Elem1d(iElem, iProp, mark, nodeList, iSec, angle, startRelease, endRelease, startOffset, endOffset, refText)
         End If
         If (m_gsaObj.IsCurve(GsaMemberType)) Then
             bIsCurve = True
         End If
         If (m_gsaObj.IsExplicit(GsaMemberType)) Then
-            ' pos is passed as the parent property, so the member's children take the member's
+            ' iProp is passed as the parent property, so the member's children take the member's
             ' section.
-            ImportExplicitElement(iElem, bCol, pos)
+            ImportExplicitElement(iElem, bCol, iProp)
             Exit Sub
         End If
         ' Elements whose reference text is "DUMMY" are skipped when m_bIncludeDummy is set.
@@ -651,12 +651,12 @@ Public Class ImportFromGsaLogForm
             Dim sw As SymbolSection = Nothing
 
             ' Children of an explicit member use the parent's property. Everything else uses its
-            ' own pos. An entity whose section is not in m_DescMap is skipped without a log line.
+            ' own iProp. An entity whose section is not in m_DescMap is skipped without a log line.
             If iParentProp > 0 Then
                 If Not m_DescMap.TryGetValue(iParentProp, sw) Then
                     Return
                 End If
-            ElseIf Not m_DescMap.TryGetValue(pos, sw) Then
+            ElseIf Not m_DescMap.TryGetValue(iProp, sw) Then
                 Return
             End If
 
