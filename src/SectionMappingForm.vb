@@ -215,11 +215,11 @@ Public Class SectionMappingForm
       '
       'The solution is to enumerate all the elements and check what each element is before casting it.
 
-      Dim muppetFilter As LogicalOrFilter = New LogicalOrFilter(catFilterColumn, catFilterFraming)
+      Dim categoryFilter As LogicalOrFilter = New LogicalOrFilter(catFilterColumn, catFilterFraming)
 
       ' The active document must be open; ActiveUIDocument is used without a check.
       filteredElementCollectorFraming = New FilteredElementCollector(m_revitObj.ActiveUIDocument.Document)
-      filteredElementCollectorFraming.WherePasses(muppetFilter)
+      filteredElementCollectorFraming.WherePasses(categoryFilter)
 
       Dim enumFamilies As IEnumerator(Of Element)
 
