@@ -233,7 +233,7 @@ Public Class UpdateFromGsaLogForm
 
                 Dim fi As FamilyInstance = CType(fecIterator.Current, FamilyInstance)
                 If StructuralType.Beam = fi.StructuralType Or StructuralType.Brace = fi.StructuralType Or StructuralType.Column = fi.StructuralType Then
-                    m_allElements.Insert(DirectCast(fi, Element))
+                    m_allElements.Insert(fi)
                 End If
             ElseIf (TypeOf fecIterator.Current Is Floor) Then
 
@@ -245,7 +245,7 @@ Public Class UpdateFromGsaLogForm
                 If param Is Nothing = False Then
                     ' FLOOR_PARAM_IS_STRUCTURAL is 1 for structural floors.
                     If param.AsInteger = 1 Then
-                        m_allElements.Insert(DirectCast(fr, Element))
+                        m_allElements.Insert(fr)
                     End If
                 End If
             ElseIf (TypeOf fecIterator.Current Is Wall) Then
@@ -263,16 +263,16 @@ Public Class UpdateFromGsaLogForm
                 If Autodesk.Revit.DB.WallKind.Curtain = wall.WallType.Kind Then
                     Continue Do
                 End If
-                m_allElements.Insert(DirectCast(wall, Element))
+                m_allElements.Insert(wall)
 
             ElseIf (TypeOf fecIterator.Current Is Level) Then
 
                 Dim lvl As Level = CType(fecIterator.Current, Level)
-                m_allElements.Insert(DirectCast(lvl, Element))
+                m_allElements.Insert(lvl)
             ElseIf (TypeOf fecIterator.Current Is Grid) Then
 
                 Dim grid As Grid = CType(fecIterator.Current, Grid)
-                m_allElements.Insert(DirectCast(grid, Element))
+                m_allElements.Insert(grid)
             End If
 
         Loop
