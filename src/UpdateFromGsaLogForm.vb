@@ -51,7 +51,7 @@ Public Class UpdateFromGsaLogForm
     Private m_elemIDList As List(Of Integer)               'List of all the elements being updated
     Private m_bColumnOrnChanged As Boolean
     Private m_bCurvedMembers As Boolean
-    Private m_newBraces As Integer
+    Private m_newFraming As Integer
     Private m_newColumns As Integer
 
     Private m_numGridLineUpdated As Integer
@@ -131,7 +131,7 @@ Public Class UpdateFromGsaLogForm
 
         m_bColumnOrnChanged = False
         m_bCurvedMembers = False
-        m_newBraces = 0
+        m_newFraming = 0
         m_newColumns = 0
         m_numGridLineUpdated = 0
 
@@ -2226,9 +2226,9 @@ Public Class UpdateFromGsaLogForm
                                                         m_dataBuffer.m_bNoOffset, startOffset, endOffset, bCurved, arcCenter + Origin)
 
                 If Not oFamInst Is Nothing Then
-                    ' m_newBraces counts every new framing instance, beams included, and the
+                    ' m_newFraming counts every new framing instance, beams included, and the
                     ' summary reports it as new framing members.
-                    m_newBraces += 1
+                    m_newFraming += 1
                     If FramCount < 1 Then
                         If m_sEnt = "MEMBER" Then
                             RevitUtil.CreateSharedParameterFraming(m_revitObj, False)
@@ -3282,8 +3282,8 @@ Public Class UpdateFromGsaLogForm
             AppendRtf("Curved members found in the model. Changes to curved members will not be updated.\par")
         End If
 
-        If Me.m_newBraces > 0 Then
-            AppendRtf("Imported " + m_newBraces.ToString() + " new framing members. \par")
+        If Me.m_newFraming > 0 Then
+            AppendRtf("Imported " + m_newFraming.ToString() + " new framing members. \par")
         End If
 
         If Me.m_newColumns > 0 Then
