@@ -590,7 +590,7 @@ Public Class UpdateFromGsaLogForm
         Dim symIdRevit As String
         Dim symNameRevit As String
         Dim uidKey As String = ""
-        Dim usageID As String = ""
+        Dim symbolUid As String = ""
         Dim bGood As Boolean
 
         Dim framingCollector As FilteredElementCollector =
@@ -740,7 +740,7 @@ Public Class UpdateFromGsaLogForm
 
                 section.uid = RevitUtil.FormatMapKey(sUIdGsa)
                 uidKey = ""
-                usageID = ""
+                symbolUid = ""
 
                 If m_bDescMap Then
                     uidKey = RevitUtil.FormatMapKey(RevitUtil.KeyForMap(usage) + section.GsaDesc)
@@ -762,8 +762,8 @@ Public Class UpdateFromGsaLogForm
                     If m_bDescMap Then
                         If GsaComUtil.SectionUsage.eBeam = usage Then
                             If m_listLoadedFramingSymbolsDesc.ContainsKey(uidKey) Then
-                                m_listLoadedFramingSymbolsDescUID.TryGetValue(uidKey, usageID)
-                                section.RevitSymboluid = usageID
+                                m_listLoadedFramingSymbolsDescUID.TryGetValue(uidKey, symbolUid)
+                                section.RevitSymboluid = symbolUid
                                 section.uid = uidKey.Trim
                                 bGood = True
                             End If
@@ -771,8 +771,8 @@ Public Class UpdateFromGsaLogForm
 
                         If GsaComUtil.SectionUsage.eColumn = usage Then
                             If m_listLoadedColumnSymbolsDesc.ContainsKey(uidKey) Then
-                                m_listLoadedColumnSymbolsDescUID.TryGetValue(uidKey, usageID)
-                                section.RevitSymboluid = usageID
+                                m_listLoadedColumnSymbolsDescUID.TryGetValue(uidKey, symbolUid)
+                                section.RevitSymboluid = symbolUid
                                 section.uid = RevitUtil.FormatMapKey(uidKey)
                                 bGood = True
                             End If
@@ -780,8 +780,8 @@ Public Class UpdateFromGsaLogForm
                     ElseIf m_bNameMap Then
                         If GsaComUtil.SectionUsage.eBeam = usage Then
                             If m_listLoadedFramingSymbolsName.ContainsKey(uidKey) Then
-                                m_listLoadedFramingSymbolsNameUID.TryGetValue(uidKey, usageID)
-                                section.RevitSymboluid = usageID
+                                m_listLoadedFramingSymbolsNameUID.TryGetValue(uidKey, symbolUid)
+                                section.RevitSymboluid = symbolUid
                                 section.uid = RevitUtil.FormatMapKey(uidKey)
                                 bGood = True
                             End If
@@ -789,8 +789,8 @@ Public Class UpdateFromGsaLogForm
 
                         If GsaComUtil.SectionUsage.eColumn = usage Then
                             If m_listLoadedColumnSymbolsName.ContainsKey(uidKey) Then
-                                m_listLoadedColumnSymbolsNameUID.TryGetValue(uidKey, usageID)
-                                section.RevitSymboluid = usageID
+                                m_listLoadedColumnSymbolsNameUID.TryGetValue(uidKey, symbolUid)
+                                section.RevitSymboluid = symbolUid
                                 section.uid = RevitUtil.FormatMapKey(uidKey)
                                 bGood = True
                             End If
