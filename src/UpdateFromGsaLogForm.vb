@@ -576,10 +576,10 @@ Public Class UpdateFromGsaLogForm
         Dim usage As GsaComUtil.SectionUsage = GsaComUtil.SectionUsage.eBoth
         Dim shape As Integer
 
-        Dim endCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralFraming)
-        Dim startCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralColumns)
+        Dim framingCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralFraming)
+        Dim columnCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralColumns)
         Dim multiCategories As LogicalOrFilter
-        multiCategories = New LogicalOrFilter(startCategory, endCategory)
+        multiCategories = New LogicalOrFilter(columnCategory, framingCategory)
 
         Dim uidSection As String = ""
         Dim fam As FamilyInstance
@@ -854,10 +854,10 @@ Public Class UpdateFromGsaLogForm
 
         AppendRtf("\par \b Checking Families... \b0 \par")
 
-        Dim endCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralFraming)
-        Dim startCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralColumns)
+        Dim framingCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralFraming)
+        Dim columnCategory As New ElementCategoryFilter(BuiltInCategory.OST_StructuralColumns)
         Dim multiCategories As LogicalOrFilter
-        multiCategories = New LogicalOrFilter(startCategory, endCategory)
+        multiCategories = New LogicalOrFilter(columnCategory, framingCategory)
 
         Dim framingCollector As FilteredElementCollector =
                  New FilteredElementCollector(m_revitObj.ActiveUIDocument.Document)
