@@ -2358,7 +2358,7 @@ Public Class UpdateFromGsaLogForm
         'import each element in the group
         Dim iEntId As Integer
         Dim sUid As String
-        Dim socMember As String = m_sEnt
+        Dim sEntity As String = m_sEnt
         ' Resetting these counters lets ImportGsaEntity request the framing and column shared
         ' parameter definitions again for any element re-created in this group. Because m_sEnt
         ' is "EL" during the loop, they are requested with the element flag.
@@ -2366,7 +2366,7 @@ Public Class UpdateFromGsaLogForm
         ColCount = 0
         'if we are updating member members and the elements constituting the member are 1d elements, we need to set m_sEnt to EL as updating is delegated
         'to another class that expects an 1d/2d element
-        If socMember.Equals("MEMBER") Then
+        If sEntity.Equals("MEMBER") Then
             m_sEnt = "EL"
             ' An element imported again here is typed from the element table, as in ImportExplicitElement.
             m_gsaObj.SelType = GsaComUtil.EntType.eType_ELEMENT
@@ -2394,9 +2394,9 @@ Public Class UpdateFromGsaLogForm
                     Continue For
                 End If
 
-                ' socMember and iElem are passed on so that UpdateEntity reads the section
+                ' sEntity and iElem are passed on so that UpdateEntity reads the section
                 ' number from the parent member record, not from the element itself.
-                UpdateEntity(iEntId, True, iElem, socMember)
+                UpdateEntity(iEntId, True, iElem, sEntity)
 
             Catch ex As Exception
                 AppendRtf("\cf6 Error updating Explicit member " + iElem.ToString() + "\par")
@@ -2404,8 +2404,8 @@ Public Class UpdateFromGsaLogForm
             End Try
         Next
         'restoring the value
-        m_sEnt = socMember
-        If socMember.Equals("MEMBER") Then m_gsaObj.SelType = GsaComUtil.EntType.eType_MEMBER
+        m_sEnt = sEntity
+        If sEntity.Equals("MEMBER") Then m_gsaObj.SelType = GsaComUtil.EntType.eType_MEMBER
     End Sub
 
     Private Sub UpdateEntity(ByVal iElem As Integer, Optional ByVal IsExplicit As Boolean = False, Optional ByVal OriginMembEleIndex As Integer = -1, Optional ByVal iEntity As String = "")
