@@ -2890,7 +2890,7 @@ Public Class UpdateFromGsaLogForm
         Dim bReleaseChanged As Boolean = False
         Dim bNoOffsetChanged As Boolean = False
         Dim bLineChanged As Boolean = False
-        Dim bCurveChanged As Boolean = False
+        Dim bOrientationChanged As Boolean = False
         'offsets of the member ends as stored in the GSA model
         Dim pStart As Double() = {0, 0, 0}
         Dim pEnd As Double() = {0, 0, 0}
@@ -3085,7 +3085,7 @@ Public Class UpdateFromGsaLogForm
             bNoOffsetChanged = RevitUtil.UpdateImpotrOffSet(framing, New XYZ(pStart(0), pStart(1), pStart(2)), New XYZ(pEnd(0), pEnd(1), pEnd(2)))
         End If
 
-        bCurveChanged = RevitUtil.UpdateImpotrOrientation(m_revitObj, framing, x2)
+        bOrientationChanged = RevitUtil.UpdateImpotrOrientation(m_revitObj, framing, x2)
 
         Dim oParameter As Autodesk.Revit.DB.Parameter = Nothing
         Try
@@ -3208,7 +3208,7 @@ Public Class UpdateFromGsaLogForm
 
         ' Any change counts the member once, as a beam or a brace according to its current
         ' Revit type.
-        If bCurveChanged Or bReleaseChanged Or bLineChanged Or bNoOffsetChanged Or bChanged Then
+        If bOrientationChanged Or bReleaseChanged Or bLineChanged Or bNoOffsetChanged Or bChanged Then
             If StructuralType.Beam = framing.StructuralType Then
                 m_numBeamsUpdated = m_numBeamsUpdated + 1
             ElseIf StructuralType.Brace = framing.StructuralType Then
