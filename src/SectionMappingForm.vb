@@ -421,7 +421,7 @@ Public Class SectionMappingForm
 
          Dim sGsaSecDsc As String = newSection.GsaDesc
          Dim sRevitSymbol As String = ""
-         Dim sIsExist As String = ""
+         Dim sFamily As String = ""
          Dim bIsStand As Boolean = True
 
          Dim bIsExist As Boolean = False
@@ -429,23 +429,23 @@ Public Class SectionMappingForm
          If ((bIsExist = False) Or (String.IsNullOrEmpty(sRevitSymbol))) Then
             ' Lookup is by section name first. Only an empty result falls back to the section
             ' description.
-            sRevitSymbol = RevitUtil.NameToRevit(newSection.GsaSecName, secUsage, m_gsaObj, sIsExist, bIsStand)
+            sRevitSymbol = RevitUtil.NameToRevit(newSection.GsaSecName, secUsage, m_gsaObj, sFamily, bIsStand)
             Dim bEmpty As Boolean = String.IsNullOrEmpty(sRevitSymbol)
             If (bEmpty.Equals(True)) Then
-               sRevitSymbol = m_gsaObj.SectionToRevitFamily(sGsaSecDsc, secUsage, sIsExist, bIsStand)
+               sRevitSymbol = m_gsaObj.SectionToRevitFamily(sGsaSecDsc, secUsage, sFamily, bIsStand)
             End If
 
-            ' The family file name is sIsExist with ".rfa" appended; for example "UC" gives
+            ' The family file name is sFamily with ".rfa" appended; for example "UC" gives
             ' "UC.rfa".
-            Dim sRevitFamilyName As String = (sIsExist & ".rfa")
-            ' Standard sections load a named symbol. Other sections load only when sIsExist is set
+            Dim sRevitFamilyName As String = (sFamily & ".rfa")
+            ' Standard sections load a named symbol. Other sections load only when sFamily is set
             ' and the section dimensions can be read, and the new symbol takes the GSA section
             ' name.
             If (bIsStand) Then
                bEmpty = False
-               bIsExist = RevitUtil.LoadFamilySymbol(m_revitObj, sRevitSymbol, sRevitFamilyName, sIsExist, sSymbolName, secUsage, bEmpty)
+               bIsExist = RevitUtil.LoadFamilySymbol(m_revitObj, sRevitSymbol, sRevitFamilyName, sFamily, sSymbolName, secUsage, bEmpty)
             Else
-               If (Not String.IsNullOrEmpty(sIsExist)) Then
+               If (Not String.IsNullOrEmpty(sFamily)) Then
                   Dim dimensions As SortedList = New SortedList()
                   If (m_gsaObj.SectionDimensions(sGsaSecDsc, dimensions)) Then
                      sRevitSymbol = newSection.GsaSecName
