@@ -425,7 +425,7 @@ Public Class SectionMappingForm
          Dim bIsStand As Boolean = True
 
          Dim bIsExist As Boolean = False
-         Dim sSymbolName As String = ""
+         Dim sSymbolUid As String = ""
          If ((bIsExist = False) Or (String.IsNullOrEmpty(sRevitSymbol))) Then
             ' Lookup is by section name first. Only an empty result falls back to the section
             ' description.
@@ -443,36 +443,36 @@ Public Class SectionMappingForm
             ' name.
             If (bIsStand) Then
                bEmpty = False
-               bIsExist = RevitUtil.LoadFamilySymbol(m_revitObj, sRevitSymbol, sRevitFamilyName, sFamily, sSymbolName, secUsage, bEmpty)
+               bIsExist = RevitUtil.LoadFamilySymbol(m_revitObj, sRevitSymbol, sRevitFamilyName, sFamily, sSymbolUid, secUsage, bEmpty)
             Else
                If (Not String.IsNullOrEmpty(sFamily)) Then
                   Dim dimensions As SortedList = New SortedList()
                   If (m_gsaObj.SectionDimensions(sGsaSecDsc, dimensions)) Then
                      sRevitSymbol = newSection.GsaSecName
-                     bIsExist = RevitUtil.LoadFamily(m_revitObj, sRevitFamilyName, sRevitSymbol, dimensions, sSymbolName)
+                     bIsExist = RevitUtil.LoadFamily(m_revitObj, sRevitFamilyName, sRevitSymbol, dimensions, sSymbolUid)
                   End If
                End If
             End If
          End If
 
-         ' A failed load, or no symbol name returned, marks the section "<Unmapped>" and keeps it
+         ' A failed load, or no symbol uid returned, marks the section "<Unmapped>" and keeps it
          ' out of the loaded-symbol lists.
-         If (Not bIsExist Or String.IsNullOrEmpty(sSymbolName)) Then
+         If (Not bIsExist Or String.IsNullOrEmpty(sSymbolUid)) Then
             newSection.SymbolName = "<Unmapped>"
-            newSection.RevitSymboluid = sSymbolName
+            newSection.RevitSymboluid = sSymbolUid
             m_newSections(id) = newSection
             Continue For
          End If
          If SectionUsage.Column = secUsage Then
             ' The entry goes into the same list PopulateGrid reads for the combo items.
             ' FinishButtonClick later searches that list by name to recover the key.
-            m_listLoadedColumnSymbols(sSymbolName) = sRevitSymbol
+            m_listLoadedColumnSymbols(sSymbolUid) = sRevitSymbol
          ElseIf SectionUsage.Framing = secUsage Then
-            m_listLoadedFramingSymbols(sSymbolName) = sRevitSymbol
+            m_listLoadedFramingSymbols(sSymbolUid) = sRevitSymbol
          End If
 
          newSection.SymbolName = sRevitSymbol
-         newSection.RevitSymboluid = sSymbolName
+         newSection.RevitSymboluid = sSymbolUid
          m_newSections(id) = newSection
 
       Next
