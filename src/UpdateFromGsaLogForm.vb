@@ -2026,7 +2026,7 @@ Public Class UpdateFromGsaLogForm
                                 Optional ByVal iActualMemberIndex As Integer = 0, Optional ByVal iParentProp As Integer = -1)
 
         Dim bCurved As Boolean
-        Dim MemuidResult As String = ""
+        Dim sMemberName As String = ""
         Dim iSecNum As Integer = 1
         Dim szType As String = ""
         Dim iProp As Integer = 0
@@ -2050,7 +2050,7 @@ Public Class UpdateFromGsaLogForm
 
         'read the member/element data from the GSA model
         If m_sEnt = "MEMBER" Then
-            m_gsaObj.Member(iElem, MemuidResult, iSecNum, szType, iNodeList, x1, iProp, dAngleRad, _
+            m_gsaObj.Member(iElem, sMemberName, iSecNum, szType, iNodeList, x1, iProp, dAngleRad, _
                             sStartRel, sEndRel, pStartOffset, pEndOffset, memtype, mattype)
         Else
             m_gsaObj.Elem1d(iElem, iSecNum, szType, iNodeList, iProp, dAngleRad, sStartRel, sEndRel, _
@@ -2249,8 +2249,8 @@ Public Class UpdateFromGsaLogForm
             If markParam IsNot Nothing Then
 
                 ' The mark is set to the member name read from GSA; for 1D elements
-                ' MemuidResult stays empty.
-                markParam.Set(MemuidResult)
+                ' sMemberName stays empty.
+                markParam.Set(sMemberName)
             End If
             RevitUtil.ImportRelease(oFamInst, sStartRel, sEndRel)
 
@@ -2635,7 +2635,7 @@ Public Class UpdateFromGsaLogForm
         Dim pStart As Double() = {0, 0, 0}
         Dim pEnd As Double() = {0, 0, 0}
 
-        Dim MemuidResult As String = "", iNodeList As List(Of Integer) = Nothing
+        Dim sMemberName As String = "", iNodeList As List(Of Integer) = Nothing
         Dim iElemEnumTyp As String = "", iNumNodes As Integer = 0, iProp As Integer = 0
         Dim x1 As Double = 0, x2 As Double = 0
         Dim S1 As String = "", S2 As String = ""
@@ -2658,7 +2658,7 @@ Public Class UpdateFromGsaLogForm
             ' orientation node, and x2 the orientation angle, which is passed on below as
             ' dBeta. S1 and S2 receive the end releases; pStart and pEnd receive the end
             ' offsets.
-            m_gsaObj.Member(iElem, MemuidResult, iProp, iElemEnumTyp, iNodeList, x1, iNumNodes, x2, S1, S2, pStart, pEnd, memtype, mattype)
+            m_gsaObj.Member(iElem, sMemberName, iProp, iElemEnumTyp, iNodeList, x1, iNumNodes, x2, S1, S2, pStart, pEnd, memtype, mattype)
         Else
             ' The slot mapping is the same for 1D elements: x2 is the orientation angle, and
             ' S1 and S2 are the releases.
@@ -2679,9 +2679,9 @@ Public Class UpdateFromGsaLogForm
         End If
 
 
-        If sProp <> MemuidResult Then
+        If sProp <> sMemberName Then
             If SecParam IsNot Nothing Then
-                SecParam.Set(MemuidResult)
+                SecParam.Set(sMemberName)
             End If
         End If
 
@@ -2898,7 +2898,7 @@ Public Class UpdateFromGsaLogForm
         Dim pStartOffSet As New XYZ(0, 0, 0), pEndOffset As New XYZ(0, 0, 0)
 
 
-        Dim MemuidResult As String = "", iNodeList As List(Of Integer) = Nothing
+        Dim sMemberName As String = "", iNodeList As List(Of Integer) = Nothing
         Dim iElemEnumTyp As String = "", iNumNodes As Integer = 0, iProp As Integer = 1
         Dim x1 As Double = 0, x2 As Double = 0
         Dim S1 As String = "", S2 As String = ""
@@ -2914,7 +2914,7 @@ Public Class UpdateFromGsaLogForm
             ' The positional mapping is the same as in UpdateStructuralColumn: x2 receives the
             ' orientation angle, and S1 and S2 the six-character end release codes. iProp
             ' starts at 1 and is overwritten with the section number.
-            m_gsaObj.Member(iElem, MemuidResult, iProp, iElemEnumTyp, iNodeList, x1, iNumNodes, x2, S1, S2, pStart, pEnd, memtype, mattype)
+            m_gsaObj.Member(iElem, sMemberName, iProp, iElemEnumTyp, iNodeList, x1, iNumNodes, x2, S1, S2, pStart, pEnd, memtype, mattype)
 
         Else
             m_gsaObj.Elem1d(iElem, iProp, iElemEnumTyp, iNodeList, iNumNodes, x2, S1, S2, pStart, pEnd, s4)
@@ -2974,9 +2974,9 @@ Public Class UpdateFromGsaLogForm
         End If
         ' The mark is compared with the GSA member name, and a changed mark counts as a change
         ' to the member.
-        If sProp <> MemuidResult Then
+        If sProp <> sMemberName Then
             If SecParam IsNot Nothing Then
-                SecParam.Set(MemuidResult)
+                SecParam.Set(sMemberName)
                 bChanged = True
             End If
         End If
