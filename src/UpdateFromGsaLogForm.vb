@@ -316,7 +316,7 @@ Public Class UpdateFromGsaLogForm
         End If
 
         AppendRtf("\b Started\b0  " & DateTime.Now.ToString() & _
-                  "    - running " & Me.GetType().Assembly.GetName().Name.ToString() & _
+                  "    - running " & Me.GetType().Assembly.GetName().Name & _
                   " " & Me.GetType().Assembly.GetName().Version.ToString() & "\par")
 
         'Open GSA file
