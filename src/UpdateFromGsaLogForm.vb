@@ -3019,8 +3019,8 @@ Public Class UpdateFromGsaLogForm
             Dim bpstartequal As Boolean
             Dim bpendequal As Boolean
             Dim booffsetequal As Boolean
-            Dim curveCount As Boolean
-            curveCount = False
+            Dim bHaunch As Boolean
+            bHaunch = False
             bpstartequal = True
             bpendequal = True
             booffsetequal = True
@@ -3029,7 +3029,7 @@ Public Class UpdateFromGsaLogForm
             ' rewritten as a single line between its nodes, even when the ends already match.
             If pElemmHaunch.Count >= 1 Then
                 'if modified perform move revit element
-                curveCount = True
+                bHaunch = True
 
             Else
                 ' The first start segment holds the Revit end points used for the comparison,
@@ -3048,7 +3048,7 @@ Public Class UpdateFromGsaLogForm
             ' A straight member is left as it is only when three conditions hold: both ends
             ' are within tolerance, the offsets match, and no haunch was found. Offsets are
             ' not compared when m_bNoOffset is set.
-            If (bpstartequal) AndAlso (bpendequal) AndAlso (booffsetequal) AndAlso (Not curveCount) Then
+            If (bpstartequal) AndAlso (bpendequal) AndAlso (booffsetequal) AndAlso (Not bHaunch) Then
                 'if not modified nothing to do
             Else
                 Dim Heightbase As Level = Nothing
