@@ -207,7 +207,7 @@ Partial Public Class ExportToGsaLogForm
 			Me.logRichTextBox.LoadFile(m_sLogFilename)
 			Me.AppendRtf("________________________________________________________________________\par\par")
 		End If
-		Me.AppendRtf("\b Started\b0  " & System.DateTime.Now.ToString() & "    - running " & Me.GetType().Assembly.GetName().Name.ToString() & " " & Me.GetType().Assembly.GetName().Version.ToString() & "\par")
+		Me.AppendRtf("\b Started\b0  " & System.DateTime.Now.ToString() & "    - running " & Me.GetType().Assembly.GetName().Name & " " & Me.GetType().Assembly.GetName().Version.ToString() & "\par")
 
 		' The model SID is built as nested braces: "{RVT:" from the constructor, then a
 		' filename block, then one block each for layer, entities, sections, units and
