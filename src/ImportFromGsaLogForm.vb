@@ -112,7 +112,7 @@ Public Class ImportFromGsaLogForm
         End If
 
         AppendRtf("\b Started\b0  " + DateTime.Now.ToString() + "    - running " +
-            Me.GetType().Assembly.GetName().Name.ToString() + " " +
+            Me.GetType().Assembly.GetName().Name + " " +
             Me.GetType().Assembly.GetName().Version.ToString() + "\par")
 
         ' Backslashes are doubled because a single backslash starts an RTF control word.
